@@ -5,7 +5,7 @@
 '   stan.txt       the database date (DATE-DB) and the clock offset in seconds
 '   dokumenty.txt  the documents, one DOK|... or POZ|... line each, written as the scanner leaves them
 ' Start: Kolektor.exe <collector end of the line> <folder> [sn=...] [program=...] [pamiec=<characters>]
-'        [beep=tak|nie] [zegar=<minutes the clock is off>]
+'        [beep=tak|nie] [zegar=<minutes the clock is off>] [rekord=<record length>]
 Module Kolektor
     Private Ustawienia As New Dictionary(Of String, String) From {
         {"sn", "10000001"}, {"program", "EtDruk ver.3 PJ"}, {"pamiec", "16000000"}, {"beep", "tak"}}
@@ -115,9 +115,10 @@ Module Kolektor
     ''' <summary>
     ''' Code 13, name 80, retail price 8, purchase price 8, stock 10, VAT 4, unit 10, CKU 8, factor 8,
     ''' flag 1, change date 19; a "P" after "ver." in the program adds the producer (25), a "J" the
-    ''' second unit (8).
+    ''' second unit (8). The setting "rekord" gives another length, for a database laid out otherwise.
     ''' </summary>
     Private Function DlugoscRekordu() As Integer
+        If Ustawienia.ContainsKey("rekord") Then Return CInt(Ustawienia("rekord"))
         Dim Program As String = Ustawienia("program")
         Dim Wersja As Integer = Math.Max(Program.IndexOf("ver."), 0)
         Return 169 + If(Program.IndexOf("P", Wersja) >= 0, 25, 0) + If(Program.IndexOf("J", Wersja) >= 0, 8, 0)

@@ -1,0 +1,128 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Runs one of the programs as its own process does: "mono EtDruk.Tests.exe ARGUMENTS" starts
+''' ETDRUK_PROGRAM (an .exe beside this one) in an application domain of its own with the same
+''' command line, after writing the ETDRUK_KONFIG lines ("name=value") into its Konfiguracja key.
+''' Meanwhile it answers every message box as a user would (ETDRUK_ODPOWIEDZI: "part of the
+''' text=Yes|No|OK|Cancel" lines, otherwise OK or Yes), prints each one as "komunikat: ...", and runs
+''' the scenario ETDRUK_SCENARIUSZ ("Class.Method" of this assembly) on a thread of its own.
+''' </summary>
+Public Module Pilot
+    Public Komunikaty As New List(Of String)
+    Private Odpowiedzi As New List(Of String())
+    Private Scenariusz As Thread
+
+    Public Function Main(ByVal Argumenty As String()) As Integer
+        Dim Program As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Environment.GetEnvironmentVariable("ETDRUK_PROGRAM"))
+        Dim Domena As AppDomain = AppDomain.CreateDomain("program", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Domena.DoCallBack(AddressOf Przygotuj)
+        Domena.ExecuteAssembly(Program, Argumenty)
+        Domena.DoCallBack(AddressOf Zakoncz)
+        Return 0
+    End Function
+
+    Private Sub Przygotuj()
+        Dim Klucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\PELRIMEX\EtDruk - KC-Firma\Konfiguracja")
+        For Each Linia As String In Linie("ETDRUK_KONFIG")
+            Dim Para As String() = Linia.Split("=".ToCharArray, 2)
+            Klucz.SetValue(Para(0), Para(1))
+        Next
+        Klucz.Close()
+        For Each Linia As String In Linie("ETDRUK_ODPOWIEDZI")
+            Odpowiedzi.Add(Linia.Split("=".ToCharArray, 2))
+        Next
+        Dim Watek As New Thread(AddressOf Odpowiadaj) With {.IsBackground = True}
+        Watek.Start()
+        Dim Nazwa As String = Environment.GetEnvironmentVariable("ETDRUK_SCENARIUSZ")
+        If Nazwa <> "" Then
+            Dim Metoda As MethodInfo = GetType(Pilot).Assembly.GetType(Nazwa.Substring(0, Nazwa.LastIndexOf("."))).GetMethod(Nazwa.Substring(Nazwa.LastIndexOf(".") + 1))
+            Scenariusz = New Thread(Sub()
+                                        Try
+                                            Metoda.Invoke(Nothing, Nothing)
+                                        Catch ex As TargetInvocationException
+                                            Console.WriteLine("scenariusz: " & ex.InnerException.ToString)
+                                            Console.Out.Flush()
+                                            Environment.Exit(1)
+                                        End Try
+                                    End Sub) With {.IsBackground = True}
+            Scenariusz.Start()
+        End If
+    End Sub
+
+    Private Sub Zakoncz()
+        If Scenariusz IsNot Nothing Then Scenariusz.Join()
+    End Sub
+
+    Private Function Linie(ByVal Zmienna As String) As String()
+        Return (If(Environment.GetEnvironmentVariable(Zmienna), "")).Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    Private Sub Odpowiadaj()
+        Dim Odpowiedziane As New HashSet(Of Form)
+        Dim Typ As Type = GetType(Form).Assembly.GetType("System.Windows.Forms.MessageBox+MessageBoxForm")
+        Do
+            Thread.Sleep(50)
+            Dim Formy As Form()
+            Try
+                Formy = Application.OpenForms.Cast(Of Form).ToArray
+            Catch ex As InvalidOperationException
+                Continue Do
+            End Try
+            For Each Okno As Form In Formy
+                If Okno.GetType Is Typ AndAlso Okno.Visible AndAlso Odpowiedziane.Add(Okno) Then
+                    Dim Tekst As String = Typ.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Okno)
+                    Dim Przyciski As MessageBoxButtons = Typ.GetField("msgbox_buttons", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Okno)
+                    Dim Wynik As DialogResult = If(Przyciski = MessageBoxButtons.YesNo, DialogResult.Yes, DialogResult.OK)
+                    Dim Regula As String() = Odpowiedzi.Find(Function(R) Tekst.Contains(R(0)))
+                    If Regula IsNot Nothing Then
+                        Wynik = [Enum].Parse(GetType(DialogResult), Regula(1))
+                        Odpowiedzi.Remove(Regula)
+                    End If
+                    SyncLock Komunikaty
+                        Komunikaty.Add(Tekst)
+                    End SyncLock
+                    Console.WriteLine("komunikat: " & Tekst.Replace(vbCrLf, " ").Replace(vbLf, " ") & " -> " & Wynik.ToString)
+                    Okno.BeginInvoke(New MethodInvoker(Sub() Okno.DialogResult = Wynik))
+                End If
+            Next
+        Loop
+    End Sub
+
+    ''' <summary>Waits until the program shows its window of type T.</summary>
+    Public Function Okno(Of T As Form)() As T
+        For Proba As Integer = 1 To 400
+            Try
+                For Each Forma As Form In Application.OpenForms
+                    If TypeOf Forma Is T AndAlso Forma.IsHandleCreated AndAlso Forma.Visible Then Return Forma
+                Next
+            Catch ex As InvalidOperationException
+            End Try
+            Thread.Sleep(50)
+        Next
+        Throw New TimeoutException("nie pokazano okna " & GetType(T).Name)
+    End Function
+
+    ''' <summary>Runs Dzialanie on the window's thread and waits until it ends, message boxes included.</summary>
+    Public Function Na(Of T)(ByVal Forma As Form, ByVal Dzialanie As Func(Of T)) As T
+        Return Forma.Invoke(Dzialanie)
+    End Function
+
+    Public Function Kontrolka(ByVal Forma As Form, ByVal Nazwa As String) As Control
+        Return Forma.Controls.Find(Nazwa, True)(0)
+    End Function
+
+    ''' <summary>Clicks the named button as a user would: a disabled or hidden one does nothing.</summary>
+    Public Sub Klik(ByVal Forma As Form, ByVal Nazwa As String)
+        Forma.Invoke(New MethodInvoker(Sub() CType(Kontrolka(Forma, Nazwa), Button).PerformClick()))
+    End Sub
+
+    Public Function Tekst(ByVal Forma As Form, ByVal Nazwa As String) As String
+        Return Na(Forma, Function() Kontrolka(Forma, Nazwa).Text)
+    End Function
+
+    Public Sub Zamknij(ByVal Forma As Form)
+        Forma.BeginInvoke(New MethodInvoker(Sub() Forma.Close()))
+    End Sub
+End Module
