@@ -4,7 +4,8 @@ Imports System.Threading
 ''' <summary>
 ''' Runs one of the programs as its own process does: "mono EtDruk.Tests.exe ARGUMENTS" starts
 ''' ETDRUK_PROGRAM (an .exe beside this one) in an application domain of its own with the same
-''' command line, after writing the ETDRUK_KONFIG lines ("name=value") into its Konfiguracja key.
+''' command line, after writing the ETDRUK_KONFIG lines ("name=value") into its Konfiguracja key
+''' ("section\name=value" through SaveSetting).
 ''' Meanwhile it answers every message box as a user would (ETDRUK_ODPOWIEDZI: "part of the
 ''' text=Yes|No|OK|Cancel" lines, otherwise OK or Yes), prints each one as "komunikat: ...", and runs
 ''' the scenario ETDRUK_SCENARIUSZ ("Class.Method" of this assembly) on a thread of its own.
@@ -27,7 +28,11 @@ Public Module Pilot
         Dim Klucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\PELRIMEX\EtDruk - KC-Firma\Konfiguracja")
         For Each Linia As String In Linie("ETDRUK_KONFIG")
             Dim Para As String() = Linia.Split("=".ToCharArray, 2)
-            Klucz.SetValue(Para(0), Para(1))
+            If Para(0).Contains("\") Then
+                SaveSetting("EtDruk - KC-Firma", Para(0).Split("\"c)(0), Para(0).Split("\"c)(1), Para(1))
+            Else
+                Klucz.SetValue(Para(0), Para(1))
+            End If
         Next
         Klucz.Close()
         For Each Linia As String In Linie("ETDRUK_ODPOWIEDZI")
@@ -103,6 +108,15 @@ Public Module Pilot
         Next
         Throw New TimeoutException("nie pokazano okna " & GetType(T).Name)
     End Function
+
+    ''' <summary>Waits until Ile message boxes have been shown and answered.</summary>
+    Public Sub CzekajNaKomunikaty(ByVal Ile As Integer)
+        For Proba As Integer = 1 To 400
+            If Komunikaty.Count >= Ile AndAlso Not Application.OpenForms.Cast(Of Form).Any(Function(F) F.GetType.Name = "MessageBoxForm") Then Exit For
+            Thread.Sleep(50)
+        Next
+        Thread.Sleep(200)
+    End Sub
 
     ''' <summary>Runs Dzialanie on the window's thread and waits until it ends, message boxes included.</summary>
     Public Function Na(Of T)(ByVal Forma As Form, ByVal Dzialanie As Func(Of T)) As T

@@ -96,11 +96,12 @@ Public Class Srodowisko
         If Scenariusz IsNot Nothing Then Start.EnvironmentVariables("ETDRUK_SCENARIUSZ") = Scenariusz.Method.DeclaringType.FullName & "." & Scenariusz.Method.Name
         Using Proces As Process = Process.Start(Start)
             Dim Bledy As Threading.Tasks.Task(Of String) = Proces.StandardError.ReadToEndAsync
-            Dim Wyjscie As String = Proces.StandardOutput.ReadToEndAsync.Result
-            If Not Proces.WaitForExit(120000) Then Proces.Kill()
-            Assert.True(Proces.ExitCode = 0, Program & " " & Argumenty & ":" & vbLf & Wyjscie & Bledy.Result)
+            Dim Wyjscie As Threading.Tasks.Task(Of String) = Proces.StandardOutput.ReadToEndAsync
+            If Not Proces.WaitForExit(60000) Then Proces.Kill()
+            Proces.WaitForExit()
+            Assert.True(Proces.ExitCode = 0, Program & " " & Argumenty & ":" & vbLf & Wyjscie.Result & Bledy.Result)
             Thread.Sleep(300)
-            Return (From Linia In Wyjscie.Split(vbLf) Where Linia.StartsWith("komunikat: ") Select Linia.Substring(11)).ToList
+            Return (From Linia In Wyjscie.Result.Split(vbLf) Where Linia.StartsWith("komunikat: ") Select Linia.Substring(11)).ToList
         End Using
     End Function
 
