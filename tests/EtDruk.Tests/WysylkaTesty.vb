@@ -116,4 +116,33 @@ Public Class WysylkaTesty
         Zamknij(Forma)
     End Sub
 
+    <Theory>
+    <InlineData("PCM ver.2", 169)>
+    <InlineData("EtDruk ver.3 J", 177)>
+    Public Sub UkladRekorduWedlugProgramuKolektora(ByVal Program As String, ByVal Dlugosc As Integer)
+        Using S As New Srodowisko("program='" & Program & "'")
+            S.Produkty(Srodowisko.Towar("5901234123457", "Mleko", "3,49", "12345678.5"))
+            S.Uruchom("EtDruk_send.exe")
+            Dim Rekord As String = S.Rekordy.Single
+            Assert.Equal(Dlugosc, Rekord.Length)
+            Assert.Equal("3.49    0.50    " & "---       " & "23% szt       C1      1.000   1" & "2026-12-01 08:00:00", Rekord.Substring(93, 76))
+            Assert.Equal(If(Dlugosc = 177, "op      ", ""), Rekord.Substring(169))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub KopiaBazyUzywanaTylkoGdyNaglowekZgodnyZKolektorem()
+        Using S As New Srodowisko
+            S.Produkty(Srodowisko.Towar("1111111111111", "A"), Srodowisko.Towar("2222222222222", "B"), Srodowisko.Towar("3333333333333", "C"))
+            S.Uruchom("EtDruk_send.exe")
+            Dim Plik As String = Directory.GetFiles(S.Dom, "10000001.txt", SearchOption.AllDirectories).Single
+            Dim Kopia As String() = File.ReadAllLines(Plik)
+            File.WriteAllLines(Plik, {Kopia(0), Kopia(1), Kopia(3)})
+            Assert.Contains("Liczba towarów dodanych: 0 Liczba towarów zaktualizowanych: 1", S.Uruchom("EtDruk_send.exe").Last)
+            File.WriteAllLines(Plik, {"2001-01-01 00:00:00", Kopia(1), Kopia(3)})
+            Assert.Contains("Liczba towarów dodanych: 0 Liczba towarów zaktualizowanych: 0", S.Uruchom("EtDruk_send.exe").Last)
+            Assert.Equal(Kopia, File.ReadAllLines(Plik))
+        End Using
+    End Sub
+
 End Class
