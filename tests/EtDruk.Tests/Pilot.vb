@@ -25,7 +25,7 @@ Public Module Pilot
     End Function
 
     Private Sub Przygotuj()
-        Dim Klucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\PELRIMEX\EtDruk - KC-Firma\Konfiguracja")
+        Dim Klucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\PELRIMEX\\EtDruk - KC-Firma\\Konfiguracja")
         For Each Linia As String In Linie("ETDRUK_KONFIG")
             Dim Para As String() = Linia.Split("=".ToCharArray, 2)
             If Para(0).Contains("\") Then
@@ -88,19 +88,22 @@ Public Module Pilot
                     SyncLock Komunikaty
                         Komunikaty.Add(Tekst)
                     End SyncLock
-                    Console.WriteLine("komunikat: " & Tekst.Replace(vbCrLf, " ").Replace(vbLf, " ") & " -> " & Wynik.ToString)
+                    Console.WriteLine("komunikat: " & Tekst.Replace(vbCrLf, " ").Replace(vbLf, " ").Replace(vbCr, " ") & " -> " & Wynik.ToString)
                     Okno.BeginInvoke(New MethodInvoker(Sub() Okno.DialogResult = Wynik))
                 End If
             Next
         Loop
     End Sub
 
-    ''' <summary>Waits until the program shows its window of type T.</summary>
+    ''' <summary>Waits until the program has loaded and shown its window of type T.</summary>
     Public Function Okno(Of T As Form)() As T
         For Proba As Integer = 1 To 400
             Try
                 For Each Forma As Form In Application.OpenForms
-                    If TypeOf Forma Is T AndAlso Forma.IsHandleCreated AndAlso Forma.Visible Then Return Forma
+                    If TypeOf Forma Is T AndAlso Forma.IsHandleCreated AndAlso Forma.Visible Then
+                        Na(Forma, Function() True)
+                        Return Forma
+                    End If
                 Next
             Catch ex As InvalidOperationException
             End Try
@@ -112,7 +115,7 @@ Public Module Pilot
     ''' <summary>Waits until Ile message boxes have been shown and answered.</summary>
     Public Sub CzekajNaKomunikaty(ByVal Ile As Integer)
         For Proba As Integer = 1 To 400
-            If Komunikaty.Count >= Ile AndAlso Not Application.OpenForms.Cast(Of Form).Any(Function(F) F.GetType.Name = "MessageBoxForm") Then Exit For
+            If Komunikaty.Count >= Ile AndAlso Not Application.OpenForms.Cast(Of Form).Any(Function(F) F.GetType.Name.EndsWith("Form") AndAlso F.Modal) Then Exit For
             Thread.Sleep(50)
         Next
         Thread.Sleep(200)
@@ -126,6 +129,32 @@ Public Module Pilot
     Public Function Kontrolka(ByVal Forma As Form, ByVal Nazwa As String) As Control
         Return Forma.Controls.Find(Nazwa, True)(0)
     End Function
+
+    ''' <summary>Sets a check box, radio button, number or text box as a user would.</summary>
+    Public Sub Ustaw(ByVal Forma As Form, ByVal Nazwa As String, ByVal Wartosc As Object)
+        Forma.Invoke(New MethodInvoker(Sub()
+                                           Dim Element As Control = Kontrolka(Forma, Nazwa)
+                                           CallByName(Element, If(TypeOf Element Is NumericUpDown, "Value", If(TypeOf Element Is TextBox, "Text", "Checked")), CallType.Let, Wartosc)
+                                       End Sub))
+    End Sub
+
+    ''' <summary>Clicks a "browse" button and picks Folder in the folder dialog that it opens.</summary>
+    Public Sub WskazFolder(ByVal Forma As Form, ByVal Przycisk As String, ByVal Folder As String)
+        Forma.BeginInvoke(New MethodInvoker(Sub() CType(Kontrolka(Forma, Przycisk), Button).PerformClick()))
+        Dim Dialog As Form = Nothing
+        For Proba As Integer = 1 To 400
+            Dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(F) F.GetType.Name = "DialogForm" AndAlso F.Visible)
+            If Dialog IsNot Nothing Then Exit For
+            Thread.Sleep(50)
+        Next
+        Dim Wybor As FolderBrowserDialog = Dialog.GetType.GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Dialog)
+        Dialog.Invoke(New MethodInvoker(Sub()
+                                            Wybor.SelectedPath = Folder
+                                            CType(GetType(FolderBrowserDialog).GetField("okButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Wybor), Button).PerformClick()
+                                        End Sub))
+        CzekajNaKomunikaty(0)
+        Na(Forma, Function() True)
+    End Sub
 
     ''' <summary>Clicks the named button as a user would: a disabled or hidden one does nothing.</summary>
     Public Sub Klik(ByVal Forma As Form, ByVal Nazwa As String)
