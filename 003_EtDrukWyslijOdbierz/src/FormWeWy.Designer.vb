@@ -159,6 +159,7 @@ Partial Class FormWeWy
         Me.ButKasujBaze.Name = "ButKasujBaze"
         Me.ButKasujBaze.Size = New System.Drawing.Size(80, 80)
         Me.ButKasujBaze.TabIndex = 3
+        Me.ButKasujBaze.Text = "Kasuj bazę"
         Me.ButKasujBaze.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButKasujBaze.UseVisualStyleBackColor = False
         '
@@ -171,6 +172,7 @@ Partial Class FormWeWy
         Me.ButWyslijZmiany.Name = "ButWyslijZmiany"
         Me.ButWyslijZmiany.Size = New System.Drawing.Size(80, 80)
         Me.ButWyslijZmiany.TabIndex = 0
+        Me.ButWyslijZmiany.Text = "Wyślij zmiany"
         Me.ButWyslijZmiany.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButWyslijZmiany.UseVisualStyleBackColor = False
         '
@@ -183,6 +185,7 @@ Partial Class FormWeWy
         Me.ButKasujDokumenty.Name = "ButKasujDokumenty"
         Me.ButKasujDokumenty.Size = New System.Drawing.Size(80, 80)
         Me.ButKasujDokumenty.TabIndex = 2
+        Me.ButKasujDokumenty.Text = "Kasuj dokumenty"
         Me.ButKasujDokumenty.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButKasujDokumenty.UseVisualStyleBackColor = False
         '
@@ -195,6 +198,7 @@ Partial Class FormWeWy
         Me.ButWyslijWszystko.Name = "ButWyslijWszystko"
         Me.ButWyslijWszystko.Size = New System.Drawing.Size(80, 80)
         Me.ButWyslijWszystko.TabIndex = 1
+        Me.ButWyslijWszystko.Text = "Wyślij wszystko"
         Me.ButWyslijWszystko.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButWyslijWszystko.UseVisualStyleBackColor = False
         '
@@ -207,6 +211,7 @@ Partial Class FormWeWy
         Me.ButOdbierz.Name = "ButOdbierz"
         Me.ButOdbierz.Size = New System.Drawing.Size(80, 80)
         Me.ButOdbierz.TabIndex = 1
+        Me.ButOdbierz.Text = "Odbierz"
         Me.ButOdbierz.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButOdbierz.UseVisualStyleBackColor = False
         '
@@ -219,6 +224,7 @@ Partial Class FormWeWy
         Me.ButSynchronizuj.Name = "ButSynchronizuj"
         Me.ButSynchronizuj.Size = New System.Drawing.Size(80, 80)
         Me.ButSynchronizuj.TabIndex = 2
+        Me.ButSynchronizuj.Text = "Synchronizuj"
         Me.ButSynchronizuj.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButSynchronizuj.UseVisualStyleBackColor = False
         '
@@ -286,6 +292,7 @@ Partial Class FormWeWy
         Me.ButStatus.Name = "ButStatus"
         Me.ButStatus.Size = New System.Drawing.Size(80, 80)
         Me.ButStatus.TabIndex = 0
+        Me.ButStatus.Text = "Status"
         Me.ButStatus.TextAlign = System.Drawing.ContentAlignment.BottomCenter
         Me.ButStatus.UseVisualStyleBackColor = False
         '

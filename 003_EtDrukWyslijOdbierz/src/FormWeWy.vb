@@ -428,13 +428,13 @@ Public Class FormWeWy
                             If ProducentWbazie Then TrescPelna = TrescPelna & Txt(CkuCod, DlugProducent)
                             If JM2Wbazie Then TrescPelna = TrescPelna & Txt(JednostkaMiary2, DlugJM2)
                             Wstaw = True
-                            DataRekord = TablicaKopiiBazy.Rows.Find(EAN)
+                            DataRekord = TablicaKopiiBazy.Rows.Find(TrescPelna.Substring(7, DlugKod))
                             ' Full sends start with an empty table, so every line is sent. In
                             ' differential mode a code whose record is unchanged is skipped. A
                             ' repeated code in the file is skipped when its record is identical
                             ' and sent again when it differs.
                             If DataRekord Is Nothing Then
-                                TablicaKopiiBazy.Rows.Add(EAN, TrescPelna.Substring(7))
+                                TablicaKopiiBazy.Rows.Add(TrescPelna.Substring(7, DlugKod), TrescPelna.Substring(7))
                             Else
                                 If DataRekord(1) = TrescPelna.Substring(7) Then
                                     Wstaw = False
