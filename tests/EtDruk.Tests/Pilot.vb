@@ -100,7 +100,7 @@ Public Module Pilot
         For Proba As Integer = 1 To 400
             Try
                 For Each Forma As Form In Application.OpenForms
-                    If TypeOf Forma Is T AndAlso Forma.IsHandleCreated AndAlso Forma.Visible Then
+                    If TypeOf Forma Is T AndAlso GetType(Form).GetField("shown_raised", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Forma) Then
                         Na(Forma, Function() True)
                         Return Forma
                     End If

@@ -17,7 +17,7 @@ Public Class Srodowisko
     Private ReadOnly Procesy As New List(Of Process)
 
     Public Sub New(Optional ByVal OpcjeKolektora As String = "")
-        For Each Folder As String In {Dom, Pliki, Terminal, Porty}
+        For Each Folder As String In {Dom, Pliki, Terminal, Kolektor()}
             Directory.CreateDirectory(Folder)
         Next
         Konfiguracja.AddRange({"Katalog Plików=" & Pliki, "Katalog transmisji z kolektorem danych=" & Terminal, "Transmisyjny=Tak"})
