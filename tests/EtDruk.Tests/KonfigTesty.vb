@@ -22,10 +22,6 @@ Public Class KonfigTesty
         End Using
     End Function
 
-    Private Shared Function Swiat(ByVal Nazwa As String) As String
-        Return Path.Combine(Path.GetDirectoryName(Environment.GetEnvironmentVariable("HOME")), Nazwa)
-    End Function
-
     <Fact>
     Public Sub K1_OdczytUstawienZRejestruIDomyslnych()
         Using S As New Srodowisko(Nothing)

@@ -25,6 +25,9 @@ Public Module Pilot
     End Function
 
     Private Sub Przygotuj()
+        ' The display is opened here, before the threads below start: a signal that interrupts
+        ' opening it makes the whole of Windows Forms fail in this domain.
+        Dim Ekran As Drawing.Rectangle = Screen.PrimaryScreen.Bounds
         Dim Klucz As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\\PELRIMEX\\EtDruk - KC-Firma\\Konfiguracja")
         For Each Linia As String In Linie("ETDRUK_KONFIG")
             Dim Para As String() = Linia.Split("=".ToCharArray, 2)
@@ -124,6 +127,11 @@ Public Module Pilot
     ''' <summary>Runs Dzialanie on the window's thread and waits until it ends, message boxes included.</summary>
     Public Function Na(Of T)(ByVal Forma As Form, ByVal Dzialanie As Func(Of T)) As T
         Return Forma.Invoke(Dzialanie)
+    End Function
+
+    ''' <summary>A folder of the test's world (Srodowisko), which holds the program's HOME.</summary>
+    Public Function Swiat(ByVal Nazwa As String) As String
+        Return Path.Combine(Path.GetDirectoryName(Environment.GetEnvironmentVariable("HOME")), Nazwa)
     End Function
 
     Public Function Kontrolka(ByVal Forma As Form, ByVal Nazwa As String) As Control

@@ -13,6 +13,11 @@ Public Class Srodowisko
     Public Shared ReadOnly Repozytorium As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", ".."))
     Public Shared ReadOnly Programy As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly Katalog As String = Path.Combine(Path.GetTempPath, "etdruk-" & Guid.NewGuid.ToString("N"))
+    Public ReadOnly Dom As String = Path.Combine(Katalog, "dom")
+    Public ReadOnly Pliki As String = Path.Combine(Katalog, "pliki")
+    Public ReadOnly Terminal As String = Path.Combine(Katalog, "terminal")
+    ''' <summary>The folder of the COM links, where the programs run.</summary>
+    Public ReadOnly Porty As String = Path.Combine(Katalog, "porty")
     Public ReadOnly Konfiguracja As New List(Of String)
     Private ReadOnly Procesy As New List(Of Process)
 
@@ -23,31 +28,6 @@ Public Class Srodowisko
         Konfiguracja.AddRange({"Katalog Plików=" & Pliki, "Katalog transmisji z kolektorem danych=" & Terminal, "Transmisyjny=Tak"})
         If OpcjeKolektora IsNot Nothing Then UruchomKolektor("COM7", OpcjeKolektora)
     End Sub
-
-    Public ReadOnly Property Dom As String
-        Get
-            Return Path.Combine(Katalog, "dom")
-        End Get
-    End Property
-
-    Public ReadOnly Property Pliki As String
-        Get
-            Return Path.Combine(Katalog, "pliki")
-        End Get
-    End Property
-
-    Public ReadOnly Property Terminal As String
-        Get
-            Return Path.Combine(Katalog, "terminal")
-        End Get
-    End Property
-
-    ''' <summary>The folder of the COM links, where the programs run.</summary>
-    Public ReadOnly Property Porty As String
-        Get
-            Return Path.Combine(Katalog, "porty")
-        End Get
-    End Property
 
     ''' <summary>The stand-in's memory for a port.</summary>
     Public Function Kolektor(Optional ByVal Port As String = "COM7") As String

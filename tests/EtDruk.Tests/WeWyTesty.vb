@@ -5,10 +5,6 @@ Public Class WeWyTesty
     Private Shared ReadOnly Dokumenty As String() = {"DOK|PZ|Dostawa 1|2026/12/01", "POZ|5901234123457|3", "POZ|12345|1.5",
         "DOK|Inwentaryzacja|Magazyn|A:1", "POZ|5900000000017|7", "DOK|Wlasny|Zwrot|X", "POZ|1|1"}
 
-    Private Shared Function Swiat(ByVal Nazwa As String) As String
-        Return Path.Combine(Path.GetDirectoryName(Environment.GetEnvironmentVariable("HOME")), Nazwa)
-    End Function
-
     Private Shared Function Etykiety(ByVal Forma As Form) As String
         Return String.Join("|", From Nazwa In {"LblNumerSeryjny", "LblWersjaProgramu", "LblIleTowarow", "LblIleTransakcji", "LblWolnaPamiec", "LblDataBazyDanychKolekt"} Select Tekst(Forma, Nazwa))
     End Function
@@ -236,6 +232,23 @@ Public Class WeWyTesty
         Dim Forma As FormWeWy = Okno(Of FormWeWy)()
         Assert.Equal({False, False, False}, From Nazwa In {"PanelWew", "ButStatus", "ButSynchronizuj"} Select Na(Forma, Function() Kontrolka(Forma, Nazwa).Enabled))
         Klik(Forma, "ButStatus")
+        Zamknij(Forma)
+    End Sub
+
+    <Fact>
+    Public Sub OdczytZPrzerwanaNumeracjaOdrzucony()
+        Using S As New Srodowisko(Nothing)
+            Directory.CreateDirectory(Path.Combine(S.Pliki, "nowe"))
+            S.Uruchom("EtDruk_read.exe", AddressOf PrzerwanaNumeracja)
+            Assert.Empty(Directory.GetFiles(Path.Combine(S.Pliki, "nowe")))
+        End Using
+    End Sub
+
+    Public Shared Sub PrzerwanaNumeracja()
+        Dim Forma As FormWeWy = Okno(Of FormWeWy)()
+        For Each Tresc As String In {"1:DOK|PZ|a|b" & vbCr & "3:POZ|5901234123457|1", "1:DOK|PZ|a|b" & vbCr & "X:POZ|5901234123457|1"}
+            Assert.False(Na(Forma, Function() Forma.PrzetworzOdczyt(Tresc & vbCr & "OK-SEND-TRA" & vbCr)))
+        Next
         Zamknij(Forma)
     End Sub
 
