@@ -1299,6 +1299,7 @@ Konczymy:
                     Application.DoEvents()
                     ProgressBar1.Style = ProgressBarStyle.Marquee
 
+                    SerialPortCom.Encoding = System.Text.Encoding.Default
                     Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes("SEND-TRA" & vbCr)
                     SerialPortCom.Write(Bufor, 0, Bufor.Length)
                     Dim Odczytane As String = ""

@@ -3,7 +3,7 @@ Imports EtDruk_WyslijOdbierz
 ''' <summary>Jobs W1-W11 of EtDruk_read (FormWeWy), the send and receive window.</summary>
 Public Class WeWyTesty
     Private Shared ReadOnly Dokumenty As String() = {"DOK|PZ|Dostawa 1|2026/12/01", "POZ|5901234123457|3", "POZ|12345|1.5",
-        "DOK|Inwentaryzacja|Magazyn|A:1", "POZ|5900000000017|7", "DOK|Wlasny|Zwrot|X", "POZ|1|1"}
+        "DOK|Inwentaryzacja|Magazyn|A:1", "POZ|5900000000017|7", "DOK|Własny dok.|Zwrot|X", "POZ|1|1"}
 
     Private Shared Function Etykiety(ByVal Forma As Form) As String
         Return String.Join("|", From Nazwa In {"LblNumerSeryjny", "LblWersjaProgramu", "LblIleTowarow", "LblIleTransakcji", "LblWolnaPamiec", "LblDataBazyDanychKolekt"} Select Tekst(Forma, Nazwa))
