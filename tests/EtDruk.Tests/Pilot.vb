@@ -7,7 +7,8 @@ Imports System.Threading
 ''' command line, after writing the ETDRUK_KONFIG lines ("name=value") into its Konfiguracja key
 ''' ("section\name=value" through SaveSetting).
 ''' Meanwhile it answers every message box as a user would (ETDRUK_ODPOWIEDZI: "part of the
-''' text=Yes|No|OK|Cancel" lines, otherwise OK or Yes), prints each one as "komunikat: ...", and runs
+''' text=answer" lines, each used once, the answer Yes, No, OK or Cancel; otherwise OK, or Yes to a
+''' question), prints each one as "komunikat: ...", and runs
 ''' the scenario ETDRUK_SCENARIUSZ ("Class.Method" of this assembly) on a thread of its own.
 ''' </summary>
 Public Module Pilot
