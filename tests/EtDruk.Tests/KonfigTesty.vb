@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Text
 Imports EtDruk_Konfig
 Imports Microsoft.Win32

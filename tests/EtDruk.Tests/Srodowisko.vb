@@ -100,8 +100,13 @@ Public Class Srodowisko
     End Sub
 
     ''' <summary>The records that the stand-in's memory holds.</summary>
-    Public Function Rekordy(Optional ByVal Port As String = "COM7") As String()
-        Return File.ReadAllLines(Path.Combine(Kolektor(Port), "baza.txt"))
+    Public Function Rekordy() As String()
+        Return File.ReadAllLines(Path.Combine(Kolektor(), "baza.txt"))
+    End Function
+
+    ''' <summary>The program's local copy of the collector's database (Bazy/<serial>.txt).</summary>
+    Public Function Kopia() As String
+        Return Directory.GetFiles(Dom, "10000001.txt", SearchOption.AllDirectories).Single
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose

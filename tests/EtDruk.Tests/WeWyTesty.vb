@@ -44,7 +44,7 @@ Public Class WeWyTesty
             Assert.Contains("Liczba towarów dodanych: 3 Liczba towarów zaktualizowanych: 0", Komunikaty(1))
             Assert.Contains("Liczba towarów dodanych: 0 Liczba towarów zaktualizowanych: 1", Komunikaty(3))
             Assert.Equal(3, S.Rekordy.Length)
-            Dim Kopia As String() = File.ReadAllLines(Directory.GetFiles(S.Dom, "10000001.txt", SearchOption.AllDirectories).Single)
+            Dim Kopia As String() = File.ReadAllLines(S.Kopia)
             Assert.Equal(S.Rekordy, Kopia.Skip(1))
         End Using
     End Sub

@@ -12,8 +12,8 @@ Public Class WysylkaTesty
             Dim Komunikaty As List(Of String) = S.Uruchom("EtDruk_send.exe")
             Assert.Contains("Liczba towarów dodanych: 0 Liczba towarów zaktualizowanych: 1", Komunikaty.Last)
             Assert.Equal(3, S.Rekordy.Length)
-            Assert.Contains("3.59", S.Rekordy()(0))
-            Dim Kopia As String() = File.ReadAllLines(Directory.GetFiles(S.Dom, "10000001.txt", SearchOption.AllDirectories).Single)
+            Assert.Contains("3.59", S.Rekordy(0))
+            Dim Kopia As String() = File.ReadAllLines(S.Kopia)
             Assert.Equal(File.ReadAllLines(Path.Combine(S.Kolektor, "stan.txt"))(0), Kopia(0))
             Assert.Equal(S.Rekordy, Kopia.Skip(1))
         End Using
@@ -135,7 +135,7 @@ Public Class WysylkaTesty
         Using S As New Srodowisko
             S.Produkty(Srodowisko.Towar("1111111111111", "A"), Srodowisko.Towar("2222222222222", "B"), Srodowisko.Towar("3333333333333", "C"))
             S.Uruchom("EtDruk_send.exe")
-            Dim Plik As String = Directory.GetFiles(S.Dom, "10000001.txt", SearchOption.AllDirectories).Single
+            Dim Plik As String = S.Kopia
             Dim Kopia As String() = File.ReadAllLines(Plik)
             File.WriteAllLines(Plik, {Kopia(0), Kopia(1), Kopia(3)})
             Assert.Contains("Liczba towarów dodanych: 0 Liczba towarów zaktualizowanych: 1", S.Uruchom("EtDruk_send.exe").Last)
