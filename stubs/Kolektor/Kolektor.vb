@@ -6,14 +6,16 @@
 '   dokumenty.txt  the documents, one DOK|... or POZ|... line each, written as the scanner leaves them
 ' Start: Kolektor.exe <collector end of the line> <folder> [sn=...] [program=...] [pamiec=<characters>]
 '        [beep=tak|nie] [zegar=<minutes the clock is off>] [rekord=<record length>]
+'        [gubi=<n>: the n-th record command is lost on the line] [bez=<a STATUS line left out>]
 Module Kolektor
     Private Ustawienia As New Dictionary(Of String, String) From {
-        {"sn", "10000001"}, {"program", "EtDruk ver.3 PJ"}, {"pamiec", "16000000"}, {"beep", "tak"}}
+        {"sn", "10000001"}, {"program", "EtDruk ver.3 PJ"}, {"pamiec", "16000000"}, {"beep", "tak"}, {"gubi", "0"}, {"bez", ""}}
     Private Katalog As String
     Private Rekordy As New List(Of String)
     Private Indeks As New Dictionary(Of String, Integer)
     Private DataBazy As String = "2000-01-01 00:00:00"
     Private Przesuniecie As TimeSpan
+    Private Zapisy As Integer
     Private Linia As Stream
     Private Zapis As New Threading.Timer(AddressOf Zapisz)
 
@@ -62,17 +64,20 @@ Module Kolektor
         Dim Wartosc As String = If(Czesci.Length > 1, Czesci(1), Nothing)
         Select Case Czesci(0)
             Case "STATUS"
-                Odpowiedz("S/N:" & Ustawienia("sn"), "Program:" & Ustawienia("program"), "Records DB:" & Rekordy.Count,
+                Odpowiedz(Array.FindAll({"S/N:" & Ustawienia("sn"), "Program:" & Ustawienia("program"), "Records DB:" & Rekordy.Count,
                           "Transactions:" & Dokumenty.Length, "Free mem.:" & (CInt(Ustawienia("pamiec")) - Zajete()),
                           "Date DB:" & DataBazy, "System date:" & Zegar.ToString("yyyy-MM-dd"),
-                          "System time:" & Zegar.ToString("HH:mm:ss"), "OK-STATUS")
+                          "System time:" & Zegar.ToString("HH:mm:ss"), "OK-STATUS"}, Function(L) L.Split(":"c)(0) <> Ustawienia("bez")))
             Case "SEND-DB"
                 For Each Rekord As String In Rekordy
                     Odpowiedz("REC-DB:" & Rekord)
                 Next
                 Odpowiedz("OK-SEND-DB")
             Case "ADD-DB", "ADO-DB"
-                If Wartosc Is Nothing OrElse Wartosc.Length <> DlugoscRekordu() Then
+                Zapisy += 1
+                If Zapisy = CInt(Ustawienia("gubi")) Then
+                    ' lost on the line: neither stored nor answered
+                ElseIf Wartosc Is Nothing OrElse Wartosc.Length <> DlugoscRekordu() Then
                     Odpowiedz("BAD-ADD-DB")
                 ElseIf Czesci(0) = "ADD-DB" AndAlso Indeks.ContainsKey(Wartosc.Substring(0, 13)) Then
                     Rekordy(Indeks(Wartosc.Substring(0, 13))) = Wartosc
