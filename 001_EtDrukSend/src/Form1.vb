@@ -427,7 +427,7 @@ Public Class Form1
 
                                     If IdxRek > 0 AndAlso Not DodanoRek Then
                                         If MessageBox.Show("Utracono połączenie z kolektorem" & vbCrLf & "Czy kontynuować wysyłanie towarów", "Błąd", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) = System.Windows.Forms.DialogResult.No Then
-                                            Exit For
+                                            GoTo NieWyslaneProgramowanie
                                         End If
                                     End If
                                 End If

@@ -490,14 +490,14 @@ Public Class FormWeWy
                                         LicznikSprawdzen = LicznikSprawdzen + 1
                                         LicznikWysylania = LicznikWysylania + 1
                                     Loop
-                                    ' Answering No leaves the loop but still saves the copy and
-                                    ' sends the closing commands.
+                                    ' Answering No skips the copy save and the closing commands, as
+                                    ' after the loop.
                                     If Wys > 0 Then
                                         If Not Dodane Then
                                             If MessageBox.Show("Utracono połączenie z kolektorem" _
                                                                & vbCrLf & "Czy kontynuować wysyłanie towarów", "Błąd", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) _
                                                                       = Windows.Forms.DialogResult.No Then
-                                                Exit For
+                                                GoTo Konczymy
                                             End If
                                         End If
                                     End If

@@ -19,6 +19,20 @@ Public Class WysylkaTesty
         End Using
     End Sub
 
+    ''' <summary>The 6th record command (the 2nd of the second run) is lost; the user stops the send.</summary>
+    <Fact>
+    Public Sub S1_PrzerwanaWysylkaNieGubiZmian()
+        Using S As New Srodowisko("gubi=6")
+            Dim Towary As String() = {"1", "2", "3", "4"}.Select(Function(K) Srodowisko.Towar(K, "T" & K)).ToArray
+            S.Produkty(Towary)
+            S.Uruchom("EtDruk_send.exe")
+            S.Produkty(Towary.Select(Function(T) T.Replace("1.00", "2.00")).ToArray)
+            Assert.DoesNotContain(S.Uruchom("EtDruk_send.exe", Odpowiedzi:="Utracono połączenie=No"), Function(K) K.Contains("pomyślnie"))
+            S.Uruchom("EtDruk_send.exe")
+            Assert.All(S.Rekordy, Sub(R) Assert.Contains("2.00", R))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub S2_TransmisjaPelnaKasujeKolektorIWysylaWszystko()
         Using S As New Srodowisko
