@@ -1284,7 +1284,7 @@ Konczymy:
         BlokujBut()
         PolaczComISprawdz()
         If StatusKolektora() Then
-            If LblIleTransakcji.Text = 0 Then
+            If LblIleTransakcji.Text = "0" Then
                 If WyswietlajKomunikaty Then
                     MessageBox.Show("Brak dokumentów do odczytu w pamięci kolektora.", "Informacja", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If

@@ -153,6 +153,15 @@ Public Class WeWyTesty
         Klikaj("ButOdbierz")
     End Sub
 
+    <Fact>
+    Public Sub W6_OdbiorGdyStatusBezLiczbyTransakcji()
+        Using S As New Srodowisko("bez=Transactions")
+            File.WriteAllLines(Path.Combine(S.Kolektor, "dokumenty.txt"), Dokumenty.Take(3))
+            S.Uruchom("EtDruk_read.exe", AddressOf W6_Odbierz, "usunąć te dane=No")
+            Assert.True(File.Exists(Path.Combine(S.Pliki, "nowe", "PZ Dostawa 1 2026-12-01.txt")))
+        End Using
+    End Sub
+
     <Theory>
     <InlineData("Transmisja różnicowa")>
     <InlineData("Transmisja pełna")>
