@@ -387,7 +387,7 @@ Public Class FormKonfig
                     While SerialPortCom.BytesToRead > 0
                         buf += SerialPortCom.ReadExisting()
                     End While
-                    If buf.IndexOf("OK-STATUS") > 0 Then
+                    If buf.IndexOf("OK-STATUS") >= 0 Then
                         ok = True
                         Exit While
                     End If

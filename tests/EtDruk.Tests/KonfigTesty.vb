@@ -154,20 +154,22 @@ Public Class KonfigTesty
     <Fact>
     Public Sub K5_TestPolaczeniaZKolektorem()
         Using S As New Srodowisko
-            S.InneUrzadzenie("COM1", False)
-            S.InneUrzadzenie("COM5", True)
+            S.InneUrzadzenie("COM1", "pty,raw,echo=0")
+            S.InneUrzadzenie("COM3", "SYSTEM:head -c 7 >/dev/null; printf OK-STATUS; cat >/dev/null")
+            S.InneUrzadzenie("COM5", "EXEC:cat")
             Dim Komunikaty As List(Of String) = S.Uruchom("EtDrukKonfig.exe", AddressOf K5_Testuj)
-            Assert.Equal(3, Komunikaty.Count)
+            Assert.Equal(4, Komunikaty.Count)
             Assert.StartsWith("Brak komunikacji z kolektorem", Komunikaty(0))
-            Assert.StartsWith("Nie rozpoznane urządzenie", Komunikaty(1))
-            Assert.StartsWith("S/N:10000001 Program:EtDruk ver.3 PJ Records DB:0 Transactions:0", Komunikaty(2))
-            Assert.Contains("OK-STATUS", Komunikaty(2))
+            Assert.StartsWith("OK-STATUS ->", Komunikaty(1))
+            Assert.StartsWith("Nie rozpoznane urządzenie", Komunikaty(2))
+            Assert.StartsWith("S/N:10000001 Program:EtDruk ver.3 PJ Records DB:0 Transactions:0", Komunikaty(3))
+            Assert.Contains("OK-STATUS", Komunikaty(3))
         End Using
     End Sub
 
     Public Shared Sub K5_Testuj()
         Dim Forma As FormKonfig = Okno(Of FormKonfig)()
-        For Each Urzadzenie As String In {"RadioCom8300RS", "RadioCom8400Bt", "RadioCom8400VCom"}
+        For Each Urzadzenie As String In {"RadioCom8300RS", "RadioCom8300Dok", "RadioCom8400Bt", "RadioCom8400VCom"}
             Ustaw(Forma, Urzadzenie, True)
             Klik(Forma, "ButTestCom")
         Next

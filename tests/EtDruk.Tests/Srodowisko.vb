@@ -50,10 +50,11 @@ Public Class Srodowisko
         Thread.Sleep(300)
     End Sub
 
-    ''' <summary>Another device on the port: a silent line, or one that echoes what it gets.</summary>
-    Public Sub InneUrzadzenie(ByVal Port As String, ByVal Echo As Boolean)
+    ''' <summary>Another device on the port, given as socat's address of the line's other end: a
+    ''' silent line ("pty,raw,echo=0"), one that echoes what it gets ("EXEC:cat"), or a command.</summary>
+    Public Sub InneUrzadzenie(ByVal Port As String, ByVal Urzadzenie As String)
         Dim Link As String = "pty,raw,echo=0,link=" & Path.Combine(Porty, Port)
-        Procesy.Add(Process.Start(New ProcessStartInfo("socat", Link & " " & If(Echo, "EXEC:cat", "pty,raw,echo=0")) With {.UseShellExecute = False}))
+        Procesy.Add(Process.Start(New ProcessStartInfo("socat", Link & " """ & Urzadzenie & """") With {.UseShellExecute = False}))
         Do Until File.Exists(Path.Combine(Porty, Port))
             Thread.Sleep(50)
         Loop
