@@ -105,7 +105,8 @@ Public Class Form1
             Dim SubKey As RegistryKey
             SubKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\PELRIMEX\\" & NazwaApl & "\\" & Grupa, False)
             If SubKey Is Nothing Then Return WartoscDomyslna
-            Return SubKey.GetValue(NazwaParam, WartoscDomyslna)
+            OdczytParam = SubKey.GetValue(NazwaParam, WartoscDomyslna)
+            SubKey.Close()
         Catch ex As Exception
             Throw ex
         End Try

@@ -322,6 +322,7 @@ Public Class FormKonfig
             ' REG_SZ.
             k = Registry.CurrentUser.CreateSubKey("SOFTWARE\\PELRIMEX\\" & NazwaApl & "\\" & Grupa, RegistryKeyPermissionCheck.ReadWriteSubTree)
             k.SetValue(NazwaParam, WartoscParam)
+            k.Close()
         Catch ex As Exception
             ' Errors reach the caller, which reports them.
             Throw ex
@@ -338,7 +339,8 @@ Public Class FormKonfig
             Else
                 ' GetValue returns Object, and it reaches the caller as String by implicit
                 ' conversion.
-                Return r.GetValue(NazwaParam, WartoscDomyslna)
+                OdczytParam = r.GetValue(NazwaParam, WartoscDomyslna)
+                r.Close()
             End If
         Catch ex As Exception
             Throw ex

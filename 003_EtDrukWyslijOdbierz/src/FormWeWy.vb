@@ -101,6 +101,7 @@ Public Class FormWeWy
         Try
             Dim Klucz As RegistryKey = Registry.CurrentUser.CreateSubKey("SOFTWARE\\PELRIMEX\\" & NazwaApl & "\\" & Grupa, RegistryKeyPermissionCheck.ReadWriteSubTree)
             Klucz.SetValue(NazwaParam, WartoscParam)
+            Klucz.Close()
         Catch ex As Exception
             Throw ex
         End Try
@@ -114,7 +115,8 @@ Public Class FormWeWy
         Try
             Dim Klucz As RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\\PELRIMEX\\" & NazwaApl & "\\" & Grupa, False)
             If Klucz Is Nothing Then Return WartoscDomyslna
-            Return Klucz.GetValue(NazwaParam, WartoscDomyslna)
+            OdczytParam = Klucz.GetValue(NazwaParam, WartoscDomyslna)
+            Klucz.Close()
         Catch ex As Exception
             Throw ex
         End Try
