@@ -541,6 +541,8 @@ Public Class Form1
                     StatusKolektora()
 
                     ' Włączanie podświetlania
+                    TmpLinKol = ""
+                    IleCzekano = 0
                     Dim arrNowyRekBaza3() As Byte = Encoding.Default.GetBytes("BACKLIGHT" & vbCr)
                     SerialPortCom.Write(arrNowyRekBaza3, 0, arrNowyRekBaza3.Length)
                     While IleCzekano < 100
@@ -558,6 +560,8 @@ Public Class Form1
                     ' The beep with parameters is tried first. Plain BEEP follows when the
                     ' collector answers ERR-UNKNOWN or gives no answer in time.
                     Dim PrzegladarkaBeep As Boolean = False
+                    TmpLinKol = ""
+                    IleCzekano = 0
                     Dim arrNowyRekBaza4() As Byte = Encoding.Default.GetBytes("BEEP:201052088405" & vbCr)
                     SerialPortCom.Write(arrNowyRekBaza4, 0, arrNowyRekBaza4.Length)
                     While IleCzekano < 100
@@ -577,6 +581,8 @@ Public Class Form1
                     End While
 
                     If Not PrzegladarkaBeep Then
+                        TmpLinKol = ""
+                        IleCzekano = 0
                         Dim arrNowyRekBaza5() As Byte = Encoding.Default.GetBytes("BEEP" & vbCr)
                         SerialPortCom.Write(arrNowyRekBaza5, 0, arrNowyRekBaza5.Length)
                         While IleCzekano < 100
@@ -971,7 +977,7 @@ NieWyslaneProgramowanie:
                 ' A clock difference of more than 2 minutes in either direction triggers the
                 ' prompt. Date and time go as separate commands with 1-second pauses, and no reply
                 ' is read for them.
-                If DataBaza.AddMinutes(2) < Now Or DataBaza.AddMinutes(-2) > Now Then
+                If DataBaza < Now.AddMinutes(-2) Or DataBaza > Now.AddMinutes(2) Then
                     If MessageBox.Show("Czas systemowy kolektora różni się od czasu w komputerze." & vbCrLf & "Czy zaktualizować czas w kolektorze?", "Uwaga", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
                         ' aktualizuje datę
                         Dim arrNowyRekData2() As Byte = Encoding.Default.GetBytes("SYS-DATE:" & Now.ToString("yyyy-MM-dd") & vbCr)

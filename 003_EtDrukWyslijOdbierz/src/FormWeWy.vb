@@ -630,10 +630,10 @@ Public Class FormWeWy
 
                     'światła
                     Dim Bufor2 As Byte() = System.Text.Encoding.Default.GetBytes("BACKLIGHT" & vbCr)
+                    OdczytaneData = ""
+                    WysData = 0
 
                     SerialPortCom.Write(Bufor2, 0, Bufor2.Length)
-                    ' WysData and OdczytaneData carry over from the PROGRAM wait, so the backlight
-                    ' and beep waits share what is left of its 100-poll budget.
                     Do While WysData < 100
                         Do While SerialPortCom.BytesToRead > 0
                             OdczytaneData = OdczytaneData & SerialPortCom.ReadExisting()
@@ -650,6 +650,8 @@ Public Class FormWeWy
                     ' If the collector answers ERR-UNKNOWN or does not confirm, a plain BEEP is
                     ' sent below.
                     Dim Bufor3 As Byte() = System.Text.Encoding.Default.GetBytes("BEEP:201052088405" & vbCr)
+                    OdczytaneData = ""
+                    WysData = 0
                     SerialPortCom.Write(Bufor3, 0, Bufor3.Length)
                     Do While WysData < 100
                         Do While SerialPortCom.BytesToRead > 0
@@ -670,6 +672,8 @@ Public Class FormWeWy
 
                     If Not BeepPrawid Then
                         Dim Bufor4 As Byte() = System.Text.Encoding.Default.GetBytes("BEEP" & vbCr)
+                        OdczytaneData = ""
+                        WysData = 0
                         SerialPortCom.Write(Bufor4, 0, Bufor4.Length)
                         Do While WysData < 100
                             Do While SerialPortCom.BytesToRead > 0
@@ -1219,7 +1223,7 @@ Konczymy:
                 LblDataSystKolektora.Text = IIf(Year(SysDataCzas) > 2000, SysDataCzas.ToString("yyyy-MM-dd HH:mm:ss"), "---")
 
                 '----------------- Ustawienie czasu -----------------------------------------------
-                If SysDataCzas.AddMinutes(2) < Date.Now Or SysDataCzas.AddMinutes(-2) > Date.Now Then
+                If SysDataCzas < Date.Now.AddMinutes(-2) Or SysDataCzas > Date.Now.AddMinutes(2) Then
                     If MessageBox.Show("Czas systemowy kolektora różni się od czasu w komputerze." & vbCrLf & "Czy zaktualizować czas w kolektorze?", "Uwaga", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
                         Dim Bufor11 As Byte() = System.Text.Encoding.Default.GetBytes("SYS-DATE:" & Now.ToString("yyyy-MM-dd") & vbCr)
                         SerialPortCom.Write(Bufor11, 0, Bufor11.Length)
