@@ -1500,8 +1500,8 @@ Konczymy:
         If ButWysun.Text = "<" Then
             PanelWysuwany.BackColor = Color.Silver
             ButWysun.Text = ">"
-            ' With the designer sizes, the panel slides by 297 - 5 - 15 = 277 px, leaving only the
-            ' toggle button visible.
+            ' With the designer sizes, the panel slides out by 297 - 5 - 15 = 277 px; sliding it
+            ' back leaves only the toggle button visible.
             PanelWysuwany.Left = PanelWysuwany.Left - (PanelWysuwany.Width - ButWysun.Left - ButWysun.Width)
         Else
             PanelWysuwany.BackColor = Color.White
