@@ -62,21 +62,15 @@ Public Class WeWyTesty
     <Fact>
     Public Sub W2_PrzerwanaWysylkaNieGubiZmian()
         Using S As New Srodowisko("gubi=6")
-            S.Produkty({"1", "2", "3", "4"}.Select(Function(K) Srodowisko.Towar(K, "T" & K)).ToArray)
-            Dim Komunikaty As List(Of String) = S.Uruchom("EtDruk_read.exe", AddressOf W2_WyslijTrzyRazy, "Utracono połączenie=No")
-            Assert.Equal(2L, Komunikaty.LongCount(Function(K) K.Contains("pomyślnie")))
-            Assert.All(S.Rekordy, Sub(R) Assert.Contains("2.00", R))
+            S.Produkty({"1", "2", "3", "4"}.Select(Function(K) Srodowisko.Towar(K, "T" & K, "3.49")).ToArray)
+            Assert.Single(S.Uruchom("EtDruk_read.exe", AddressOf W2_WyslijDwaRazy, "Utracono połączenie=No"), Function(K) K.Contains("pomyślnie"))
+            S.Uruchom("EtDruk_read.exe", AddressOf W2_Wyslij)
+            Assert.All(S.Rekordy, Sub(R) Assert.Contains("3.59", R))
         End Using
     End Sub
 
-    Public Shared Sub W2_WyslijTrzyRazy()
-        Dim Forma As FormWeWy = Okno(Of FormWeWy)()
-        Klik(Forma, "ButWyslijZmiany")
-        Dim Plik As String = Path.Combine(Swiat("terminal"), "EtDruk_send.txt")
-        File.WriteAllText(Plik, File.ReadAllText(Plik).Replace("1.00", "2.00"))
-        Klik(Forma, "ButWyslijZmiany")
-        Klik(Forma, "ButWyslijZmiany")
-        Zamknij(Forma)
+    Public Shared Sub W2_Wyslij()
+        Klikaj("ButWyslijZmiany")
     End Sub
 
     <Fact>
