@@ -221,20 +221,20 @@ Public Class FormWeWy
     ''' </summary>
     Private Sub Wyslij(ByVal TypTransm As TypTransmisji)
         BlokujBut()
-        Dim Nazwa As String = KatalogTransmisjiZKolektorem & OdczytParam("Konfiguracja", "Ostatni wysłany plik", "EtDruk_send.txt")
+        Dim NazwaPliku As String = KatalogTransmisjiZKolektorem & OdczytParam("Konfiguracja", "Ostatni wysłany plik", "EtDruk_send.txt")
 
         Try 'sprawdzanie pliku z bazą danych
             LblRodzajTransm.Text = "Sprawdzanie pliku"
             ProgressBar1.Style = ProgressBarStyle.Marquee
             Application.DoEvents()
-            If Not File.Exists(Nazwa) Then
-                MessageBox.Show("Brak pliku z bazą danych:" & vbCrLf & Nazwa, "Uwaga", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            If Not File.Exists(NazwaPliku) Then
+                MessageBox.Show("Brak pliku z bazą danych:" & vbCrLf & NazwaPliku, "Uwaga", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 OdBlokujBut()
                 LblRodzajTransm.Text = ""
                 ProgressBar1.Style = ProgressBarStyle.Blocks
                 Exit Sub
             Else
-                Dim DataBazy As DateTime = File.GetLastWriteTime(Nazwa)
+                Dim DataBazy As DateTime = File.GetLastWriteTime(NazwaPliku)
                 If MessageBox.Show("Czas ostatniej aktualizacji pliku bazy danych to:" & vbCrLf & DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCrLf & "Czy chcesz " & IIf(TypTransm = TypTransmisji.Zmiany, "zaktualizować nim kolektor?", "wysłać go do kolektora?").ToString(), "Uwaga", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.No Then
                     OdBlokujBut()
                     LblRodzajTransm.Text = ""
@@ -265,22 +265,21 @@ Public Class FormWeWy
 
             Dim CenaDetZCentami As Decimal
             Dim CenaZakZCentami As Decimal
-            Dim Cena2ZCentami As Decimal
-            Dim Cena2ZCentami3 As String
-            ' This local shadows the class field of the same name. From here on, the date sent as
-            ' DATE-DB and written into the copy header is the product file's write time, not the
-            ' date read by STATUS.
-            Dim DataBazyDanychKolekt As DateTime
-            Dim Producent As String
-            Dim Zrodlo As String
+            Dim Stan As Decimal
+            Dim StanTxt As String
+            ' The date sent as DATE-DB and written into the copy header is the product file's write
+            ' time, not the date read by STATUS.
+            Dim DataBazy As DateTime
+            Dim VAT As String
+            Dim JednostkaMiary As String
             Dim TrescPelna As String
-            Dim DataBazyDanychFirma As String
-            Dim RodzajEAN As String
-            Dim UrzadzeniaSprzedazy As String
-            Dim NumerKatalogowy As String
-            Dim CkuCod As String
+            Dim DataZmiany As String
+            Dim CKU As String
+            Dim WysylacUrz As String
+            Dim NazwaTowaru As String
+            Dim Producent As String
             Dim JednostkaMiary2 As String
-            Dim IleWSzt2 As Decimal
+            Dim Przelicznik As Decimal
 
             Dim TablicaKopiiBazy As DataTable
             Dim Wys As Integer
@@ -292,15 +291,15 @@ Public Class FormWeWy
             Dim ex As Exception
             Try
                 ProgressBar1.Value = 0
-                DataBazyDanychKolekt = Now()
+                DataBazy = Now()
                 Try
-                    DataBazyDanychKolekt = File.GetLastWriteTime(Nazwa)
+                    DataBazy = File.GetLastWriteTime(NazwaPliku)
                 Catch ex
-                    DataBazyDanychKolekt = Now()
+                    DataBazy = Now()
                 End Try
                 ' The same ANSI encoding is used to turn records into bytes for the port, so
                 ' characters survive the round trip unchanged.
-                Linie = File.ReadAllLines(Nazwa, System.Text.Encoding.Default)
+                Linie = File.ReadAllLines(NazwaPliku, System.Text.Encoding.Default)
 
                 Dim LiczbaLinii As Integer = Linie.Length
                 If LiczbaLinii = 0 Then
@@ -356,13 +355,9 @@ Public Class FormWeWy
                 Application.DoEvents()
 
                 Dim LicznikDod As Integer
-                Dim LicznikUsun As Integer
                 Dim LicznikUpd As Integer
-                Dim LicznikSprawdzen As Integer
-                LicznikUsun = 0
                 LicznikDod = 0
                 LicznikUpd = 0
-                LicznikSprawdzen = 0
                 Przerwij = False
                 Try
                     ' A failure here is only reported. The first Write below then throws into the
@@ -376,7 +371,7 @@ Public Class FormWeWy
                 End Try
 
                 Wys = 0
-                Dim BylLicznikWysylania As Boolean = False
+                Dim Wyslano As Boolean = False
                 For Each LiniaBazy As String In Linie
                     Dim LiniaBazyTab As String() = LiniaBazy.Split(vbTab)
                     ' Lines with fewer than 13 tab-separated columns, and every line after
@@ -385,27 +380,27 @@ Public Class FormWeWy
 
 
                         EAN = Trim(LiniaBazyTab(0) & " ")
-                        NumerKatalogowy = LiniaBazyTab(1)
+                        NazwaTowaru = LiniaBazyTab(1)
                         CenaDetZCentami = Num(LiniaBazyTab(2))
                         CenaZakZCentami = Num(LiniaBazyTab(3))
-                        Cena2ZCentami = Num(LiniaBazyTab(4))
-                        Cena2ZCentami3 = Num3(Cena2ZCentami)
+                        Stan = Num(LiniaBazyTab(4))
+                        StanTxt = Num3(Stan)
                         ' Ten characters is the slot width. A longer value such as 1234567.000 (11
                         ' characters) is sent as " ---" rather than cut to a wrong number.
-                        If Cena2ZCentami3.Length > DlugStan Then Cena2ZCentami3 = " ---"
-                        Producent = LiniaBazyTab(5)
-                        Zrodlo = LiniaBazyTab(6)
-                        RodzajEAN = LiniaBazyTab(7)
-                        IleWSzt2 = Num(LiniaBazyTab(8))
-                        UrzadzeniaSprzedazy = LiniaBazyTab(9)
-                        DataBazyDanychFirma = LiniaBazyTab(10)
-                        CkuCod = LiniaBazyTab(11)
+                        If StanTxt.Length > DlugStan Then StanTxt = " ---"
+                        VAT = LiniaBazyTab(5)
+                        JednostkaMiary = LiniaBazyTab(6)
+                        CKU = LiniaBazyTab(7)
+                        Przelicznik = Num(LiniaBazyTab(8))
+                        WysylacUrz = LiniaBazyTab(9)
+                        DataZmiany = LiniaBazyTab(10)
+                        Producent = LiniaBazyTab(11)
                         JednostkaMiary2 = LiniaBazyTab(12)
 
                         ' Codes longer than 13 characters go only to the error log and are never
                         ' sent. The copy table is not touched for them.
                         If EAN.Length > 13 Then 'jęsli kod kreskowy jest za długi
-                            ZaDlugiKod(EAN, NumerKatalogowy)
+                            ZaDlugiKod(EAN, NazwaTowaru)
                         Else
                             ' Every record starts with a 7-character prefix: ADO-DB: when the
                             ' collector reported no products, ADD-DB: otherwise. Substring(7)
@@ -417,17 +412,17 @@ Public Class FormWeWy
                             ' optional fields are on.
                             TrescPelna = IIf(LblIleTowarow.Text = 0, "ADO-DB:", "ADD-DB:").ToString _
                                     & Txt(EAN.Replace("?", ""), DlugKod) _
-                                    & Txt(NumerKatalogowy, DlugNazwa) _
+                                    & Txt(NazwaTowaru, DlugNazwa) _
                                     & Num(CenaDetZCentami, DlugCenaDet) _
                                     & Num(CenaZakZCentami, DlugCenaZak) _
-                                    & Txt(Cena2ZCentami3, DlugStan) _
-                                    & Txt(Producent, DlugVAT) _
-                                    & Txt(Zrodlo.Trim, DlugJM) _
-                                    & Txt(RodzajEAN.Trim, DlugCKU) _
-                                    & Num3(IleWSzt2, DlugPrzelicznik) _
-                                    & Txt(UrzadzeniaSprzedazy.Trim, DlugWysylacUrz) _
-                                    & Txt(DataBazyDanychFirma.Trim, DlugDataZmiany)
-                            If ProducentWbazie Then TrescPelna = TrescPelna & Txt(CkuCod, DlugProducent)
+                                    & Txt(StanTxt, DlugStan) _
+                                    & Txt(VAT, DlugVAT) _
+                                    & Txt(JednostkaMiary.Trim, DlugJM) _
+                                    & Txt(CKU.Trim, DlugCKU) _
+                                    & Num3(Przelicznik, DlugPrzelicznik) _
+                                    & Txt(WysylacUrz.Trim, DlugWysylacUrz) _
+                                    & Txt(DataZmiany.Trim, DlugDataZmiany)
+                            If ProducentWbazie Then TrescPelna = TrescPelna & Txt(Producent, DlugProducent)
                             If JM2Wbazie Then TrescPelna = TrescPelna & Txt(JednostkaMiary2, DlugJM2)
                             Wstaw = True
                             DataRekord = TablicaKopiiBazy.Rows.Find(TrescPelna.Substring(7, DlugKod))
@@ -458,7 +453,7 @@ Public Class FormWeWy
                                 Dim Odczytane2 As String = ""
                                 Dim Dodane As Boolean = False
                                 Dim LicznikWysylania As Integer = 0
-                                If BylLicznikWysylania Then
+                                If Wyslano Then
                                     Do While Wys > 0 AndAlso LicznikWysylania < 400
                                         Do While SerialPortCom.BytesToRead > 0
                                             Odczytane2 = Odczytane2 & SerialPortCom.ReadExisting()
@@ -489,7 +484,6 @@ Public Class FormWeWy
                                             Exit Do
                                         End If
                                         Threading.Thread.Sleep(1)
-                                        LicznikSprawdzen = LicznikSprawdzen + 1
                                         LicznikWysylania = LicznikWysylania + 1
                                     Loop
                                     ' Answering No skips the copy save and the closing commands, as
@@ -506,7 +500,7 @@ Public Class FormWeWy
                                 End If
 
                                 SerialPortCom.Write(Bufor, 0, Bufor.Length)
-                                BylLicznikWysylania = True
+                                Wyslano = True
                             End If
 
                         End If
@@ -519,7 +513,7 @@ Public Class FormWeWy
 
                 ' The last record's acknowledgement is collected here, because no further write
                 ' waits for it.
-                If BylLicznikWysylania Then
+                If Wyslano Then
 
                     Dim LicznikWysylania As Integer = 0
                     Dim Odczytane2 As String = ""
@@ -555,7 +549,6 @@ Public Class FormWeWy
                             Exit Do
                         End If
                         Threading.Thread.Sleep(1)
-                        LicznikSprawdzen = LicznikSprawdzen + 1
                         LicznikWysylania = LicznikWysylania + 1
                     Loop
 
@@ -574,7 +567,7 @@ Public Class FormWeWy
 
                 ' The copy holds every row put into the table above, whether or not the collector
                 ' acknowledged it.
-                ZapiszBazeDoPliku(TablicaKopiiBazy, DataBazyDanychKolekt)
+                ZapiszBazeDoPliku(TablicaKopiiBazy, DataBazy)
                 Me.BringToFront()
                 Activate()
 
@@ -587,9 +580,9 @@ Public Class FormWeWy
                     Message = "."
                     Dim OdczytaneData As String = ""
                     Dim WysData As Integer = 0
-                    If DataBazyDanychKolekt <> Nothing Then
+                    If DataBazy <> Nothing Then
                         Message = ", ale nie potwierdzono aktualizacji daty bazy danych w kolektorze."
-                        Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes("DATE-DB:" & DataBazyDanychKolekt.ToString("yyyy-MM-dd HH:mm:ss") & vbCr)
+                        Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes("DATE-DB:" & DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCr)
                         SerialPortCom.Write(Bufor, 0, Bufor.Length)
                         Do While WysData < 100
                             Do While SerialPortCom.BytesToRead > 0
