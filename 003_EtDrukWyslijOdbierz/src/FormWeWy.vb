@@ -1126,13 +1126,12 @@ Konczymy:
                 Exit Function
             Else
                 Dim Tablica As String() = Odczytane.Split(vbCr)
-                Dim NumerSeryjny As String = ""
-                Dim NumerSeryjnyOdczyt As String = "---"
+                Dim ProgramNaKolektorze As String = ""
+                Dim NumerSeryjny As String = "---"
                 Dim RecordDB = -1
                 Dim TransDB = -1
                 Dim FreeMem = -1
-                Dim DateDB = DateTime.MinValue
-                Dim DateDB2 = ""
+                Dim DateDB = ""
                 Dim SysDate = ""
                 Dim SysTime = ""
 
@@ -1148,9 +1147,9 @@ Konczymy:
                         ' "---".
                         TablicaLinia = Linia.Split(Separator, 2)
                         If TablicaLinia(0) = "S/N" Then
-                            NumerSeryjnyOdczyt = TablicaLinia(1)
-                        ElseIf TablicaLinia(0) = "Program" Then
                             NumerSeryjny = TablicaLinia(1)
+                        ElseIf TablicaLinia(0) = "Program" Then
+                            ProgramNaKolektorze = TablicaLinia(1)
                         ElseIf TablicaLinia(0) = "Records DB" Then
                             RecordDB = CInt(TablicaLinia(1))
                         ElseIf TablicaLinia(0) = "Transactions" Then
@@ -1158,7 +1157,7 @@ Konczymy:
                         ElseIf TablicaLinia(0) = "Free mem." Then
                             FreeMem = CInt(TablicaLinia(1))
                         ElseIf TablicaLinia(0) = "Date DB" Then
-                            DateDB2 = TablicaLinia(1)
+                            DateDB = TablicaLinia(1)
                         ElseIf TablicaLinia(0) = "System date" Then
                             SysDate = TablicaLinia(1)
                         ElseIf TablicaLinia(0) = "System time" Then
@@ -1169,7 +1168,7 @@ Konczymy:
                 Next
                 ' The Program line is required. Without it, or with a program name not in the list
                 ' below, the status fails and callers do nothing further.
-                If NumerSeryjny = "" Then
+                If ProgramNaKolektorze = "" Then
                     MessageBox.Show("Nie rozponano wersji oprogramowania w kolektorze", "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     StatusKolektora = False
                     Exit Function
@@ -1177,34 +1176,34 @@ Konczymy:
 
                 ' Without an S/N line the label becomes "---", so every such collector shares one
                 ' local copy file.
-                If NumerSeryjnyOdczyt <> "" Then
-                    LblNumerSeryjny.Text = NumerSeryjnyOdczyt
+                If NumerSeryjny <> "" Then
+                    LblNumerSeryjny.Text = NumerSeryjny
                 End If
 
-                LblWersjaProgramu.Text = NumerSeryjny
+                LblWersjaProgramu.Text = ProgramNaKolektorze
 
-                If NumerSeryjny.IndexOf("PCM ver.2") = -1 And _
-                    NumerSeryjny.IndexOf("EtDruk ver.2") = -1 And _
-                    NumerSeryjny.IndexOf("EtDruk ver.3") = -1 Then
+                If ProgramNaKolektorze.IndexOf("PCM ver.2") = -1 And _
+                    ProgramNaKolektorze.IndexOf("EtDruk ver.2") = -1 And _
+                    ProgramNaKolektorze.IndexOf("EtDruk ver.3") = -1 Then
                     MessageBox.Show("Nieobsługiwana wersja oprogramowania w kolektorze", "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                     StatusKolektora = False
                     Exit Function
                 End If
 
-                Dim PoczOznacz As Integer = NumerSeryjny.IndexOf("ver.")
+                Dim IdxVer As Integer = ProgramNaKolektorze.IndexOf("ver.")
                 ' A P found from "ver." onwards switches on the 25-character field, and a J
                 ' switches on the 8-character field. Both are appended to each record only when
                 ' set, so the record length follows the program reported by the collector. A P
                 ' before "ver." does not count.
-                Dim PozDruga As Integer = NumerSeryjny.IndexOf("P", PoczOznacz)
-                ProducentWbazie = PozDruga > 2
-                Dim PozTrzecia As Integer = NumerSeryjny.IndexOf("J", PoczOznacz)
-                JM2Wbazie = PozTrzecia > 2
+                Dim IdxProd As Integer = ProgramNaKolektorze.IndexOf("P", IdxVer)
+                ProducentWbazie = IdxProd > 2
+                Dim IdxJM2 As Integer = ProgramNaKolektorze.IndexOf("J", IdxVer)
+                JM2Wbazie = IdxJM2 > 2
 
 
                 ' A failed parse leaves DateTime.MinValue in the class field, and then no copy
                 ' header can match.
-                DateTime.TryParse(DateDB2, DataBazyDanychKolekt)
+                DateTime.TryParse(DateDB, DataBazyDanychKolekt)
                 Dim SysDataCzas As DateTime
                 DateTime.TryParse(SysDate & " " & SysTime, SysDataCzas)
 
