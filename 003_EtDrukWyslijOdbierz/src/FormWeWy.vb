@@ -1399,53 +1399,50 @@ Konczymy:
             Application.DoEvents()
             Dim Plik As FileStream = Nothing
             Dim JestPlik As Boolean = False
-            Dim LicznikPlikow2 As Integer = 0
             Dim LicznikPlikow As Integer = 0
             Dim LicznikPozycji As Integer = 0
-            Dim JakaLinia2 As String()
+            Dim PolaLinii As String()
             Dim LiniaTrans As String()
-            Dim Separator2(0 To 0) As Char
-            Separator2(0) = ":"
-            Dim Separator3(0 To 0) As Char
-            Separator3(0) = "|"
+            Dim SeparatorPol(0 To 0) As Char
+            SeparatorPol(0) = "|"
             Dim NazwaPliku As String
             Try
                 For Each JakaLinia In Linie
                     If JakaLinia <> "OK-SEND-TRA" And JakaLinia <> "" Then
-                        LiniaTrans = JakaLinia.Split(Separator2, 2)
-                        JakaLinia2 = LiniaTrans(1).Split(Separator3)
+                        LiniaTrans = JakaLinia.Split(Separator, 2)
+                        PolaLinii = LiniaTrans(1).Split(SeparatorPol)
                         ' A DOK line needs at least four fields: type, then two parts of the file
                         ' name. An unrecognised type closes the previous file and leaves JestPlik
                         ' False, so its POZ lines are counted but not written. The same happens to
                         ' POZ lines before the first DOK.
-                        If JakaLinia2.Length > 3 AndAlso JakaLinia2(0) = "DOK" Then
+                        If PolaLinii.Length > 3 AndAlso PolaLinii(0) = "DOK" Then
                             If JestPlik Then
                                 JestPlik = False
                                 Plik.Close()
                             End If
                             LicznikPlikow = LicznikPlikow + 1
-                            Select Case JakaLinia2(1)
+                            Select Case PolaLinii(1)
                                 Case "Inwentaryzacja", "Inwent.", "Inwent"
-                                    NazwaPliku = KatalogPlikow & "nowe\Inw. " & NazPliku(JakaLinia2(2).Trim) & " " & NazPliku(JakaLinia2(3)) & ".txt"
+                                    NazwaPliku = KatalogPlikow & "nowe\Inw. " & NazPliku(PolaLinii(2).Trim) & " " & NazPliku(PolaLinii(3)) & ".txt"
                                     SprawdzNazwePliku(NazwaPliku)
                                     Plik = File.Open(NazwaPliku, FileMode.Create, FileAccess.Write, FileShare.Read)
                                     JestPlik = True
                                 Case "PZ"
-                                    NazwaPliku = KatalogPlikow & "nowe\PZ " & NazPliku(JakaLinia2(2).Trim) & " " & NazPliku(JakaLinia2(3)) & ".txt"
+                                    NazwaPliku = KatalogPlikow & "nowe\PZ " & NazPliku(PolaLinii(2).Trim) & " " & NazPliku(PolaLinii(3)) & ".txt"
                                     SprawdzNazwePliku(NazwaPliku)
                                     Plik = File.Open(NazwaPliku, FileMode.Create, FileAccess.Write, FileShare.Read)
                                     JestPlik = True
                                 Case "Własny dok.", "Własny", "Wlasny"
-                                    NazwaPliku = KatalogPlikow & "nowe\" & NazPliku(JakaLinia2(2).Trim) & " " & NazPliku(JakaLinia2(3)) & ".txt"
+                                    NazwaPliku = KatalogPlikow & "nowe\" & NazPliku(PolaLinii(2).Trim) & " " & NazPliku(PolaLinii(3)) & ".txt"
                                     SprawdzNazwePliku(NazwaPliku)
                                     Plik = File.Open(NazwaPliku, FileMode.Create, FileAccess.Write, FileShare.Read)
                                     JestPlik = True
                             End Select
-                        ElseIf JakaLinia2.Length > 2 AndAlso JakaLinia2(0) = "POZ" Then
+                        ElseIf PolaLinii.Length > 2 AndAlso PolaLinii(0) = "POZ" Then
                             LicznikPozycji = LicznikPozycji + 1
                             If JestPlik Then
                                 'od wersji EtDruk_ver2 już nie ma ilości
-                                Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes(JakaLinia2(1) & "," & JakaLinia2(2) & vbCrLf)
+                                Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes(PolaLinii(1) & "," & PolaLinii(2) & vbCrLf)
                                 Plik.Write(Bufor, 0, Bufor.Length)
                             End If
                         End If
