@@ -20,9 +20,9 @@ Public Class Form1
     Private TransmisjaRoznicowa As Boolean = False
 
     ''' <summary>
-    ''' Field widths of the fixed-width record sent to the collector. DlugKod must stay 13: the copy
-    ''' loaders cut the key with a literal 13 (Substring(7, 13) from the collector, Substring(0, 13)
-    ''' from the file), and a different width would make every lookup miss.
+    ''' Field widths of the fixed-width record sent to the collector. The copy loaders cut the key
+    ''' with DlugKod too (Substring(7, DlugKod) from the collector, Substring(0, DlugKod) from the
+    ''' file).
     ''' </summary>
     Private DlugKod As Integer = 13
     Private DlugNazwa As Integer = 80
@@ -333,7 +333,7 @@ Public Class Form1
 
                         ' The length is checked before "?" is removed. Codes longer than 13
                         ' characters are only logged; they are neither sent nor added to the copy.
-                        If TmpKod.Length > 13 Then
+                        If TmpKod.Length > DlugKod Then
                             ZaDlugiKod(TmpKod, TmpNazwa)
                         Else
                             ' Both prefixes are 7 characters long, which is what every
@@ -651,7 +651,7 @@ NieWyslaneProgramowanie:
                         ' record. A line shorter than 20 characters throws. A code repeated by the
                         ' collector throws a ConstraintException because EAN is the primary key.
                         ' Both errors are rethrown to Dzialaj.
-                        TabelaKopiiBazy.Rows.Add(Linijka.Substring(7, 13), Linijka.Substring(7))
+                        TabelaKopiiBazy.Rows.Add(Linijka.Substring(7, DlugKod), Linijka.Substring(7))
                         Czekacz = 0
                     End If
                     ProgressBar1.Value = IdxRek
@@ -761,7 +761,7 @@ NieWyslaneProgramowanie:
                 ' Copy lines are stored without the command prefix, so the key is the first 13
                 ' characters. A shorter line or a repeated code throws. The message below is then
                 ' shown, and the table keeps the rows read so far.
-                TabelaKopiiBazy.Rows.Add(Linijka.Substring(0, 13), Linijka)
+                TabelaKopiiBazy.Rows.Add(Linijka.Substring(0, DlugKod), Linijka)
                 Licznik = Licznik + 1
                 If (Licznik Mod 10) = 0 Then
                     LblRodzajTransm.Text = "Odczyt kopii bazy danych kolektora " & Licznik

@@ -399,16 +399,16 @@ Public Class FormWeWy
 
                         ' Codes longer than 13 characters go only to the error log and are never
                         ' sent. The copy table is not touched for them.
-                        If EAN.Length > 13 Then 'jęsli kod kreskowy jest za długi
+                        If EAN.Length > DlugKod Then 'jęsli kod kreskowy jest za długi
                             ZaDlugiKod(EAN, NazwaTowaru)
                         Else
                             ' Every record starts with a 7-character prefix: ADO-DB: when the
                             ' collector reported no products, ADD-DB: otherwise. Substring(7)
                             ' strips the prefix, so the stored copy compares the same under either
-                            ' one. The 13 characters after the prefix are the code, which
-                            ' PobierzBazeZKolektora (Substring(7, 13)) and PobierzBazeZPliku
-                            ' (Substring(0, 13)) rely on. Field widths come from the Dlug* values
-                            ' in the order written: 169 characters, plus 25 and 8 when the
+                            ' one. The DlugKod characters after the prefix are the code, which
+                            ' PobierzBazeZKolektora (Substring(7, DlugKod)) and PobierzBazeZPliku
+                            ' (Substring(0, DlugKod)) rely on. Field widths come from the Dlug*
+                            ' values in the order written: 169 characters, plus 25 and 8 when the
                             ' optional fields are on.
                             TrescPelna = IIf(LblIleTowarow.Text = 0, "ADO-DB:", "ADD-DB:").ToString _
                                     & Txt(EAN.Replace("?", ""), DlugKod) _
@@ -737,7 +737,7 @@ Konczymy:
                         ' A duplicate code breaks the table's primary key and throws, as does a
                         ' line shorter than 20 characters. The exception is rethrown to Wyslij,
                         ' which ends the send.
-                        TabelaKopiiBazy.Rows.Add(Odczytane.Substring(7, 13), Odczytane.Substring(7))
+                        TabelaKopiiBazy.Rows.Add(Odczytane.Substring(7, DlugKod), Odczytane.Substring(7))
                         IleCzekano = 0
                     End If
                     ProgressBar1.Value = LicznikLinii
@@ -863,7 +863,7 @@ Konczymy:
                 JakaLinia = Plik.ReadLine
                 ' A line shorter than 13 characters or a repeated code throws. The table then
                 ' keeps the rows read so far, and Wyslij sends every product missing from it.
-                TabelaKopiiBazy.Rows.Add(JakaLinia.Substring(0, 13), JakaLinia)
+                TabelaKopiiBazy.Rows.Add(JakaLinia.Substring(0, DlugKod), JakaLinia)
                 licznik = licznik + 1
                 If licznik Mod 10 = 0 Then
                     LblRodzajTransm.Text = "Odczyt kopii bazy danych kolektora " & licznik
