@@ -213,7 +213,6 @@ Public Class Form1
             Dim KluczKodu As String
             Dim IleRekUstaw As Integer
             Dim IleRekDodaj As Integer
-            Dim IleWstrzymano As Integer
             Dim Szukacz As DataTable
 
             LblRodzajTransm.Text = "Przygotowanie danych do wysłania"
@@ -285,7 +284,6 @@ Public Class Form1
                 IleWnList = 0
                 IleRekDodaj = 0
                 IleRekUstaw = 0
-                IleWstrzymano = 0
                 Przerwij = False
                 Try
                     If Not SerialPortCom.IsOpen Then
@@ -295,12 +293,12 @@ Public Class Form1
                 Catch ex As Exception
                     MessageBox.Show("Błąd otwarcia portu" & vbCrLf & ex.Message, "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End Try
-                Dim LinijkaWysylacUrzadzenia As Boolean
-                Dim RekWarunkowe As DataRow
+                Dim WyslacRekord As Boolean
+                Dim RekordKopii As DataRow
                 Dim Wyslano As Boolean
                 IdxRek = 0
-                RekWarunkowe = Nothing
-                LinijkaWysylacUrzadzenia = True
+                RekordKopii = Nothing
+                WyslacRekord = True
                 Wyslano = False
 
                 For Each LinijkaPlikuWysylki As String In PlikWysylki
@@ -357,14 +355,14 @@ Public Class Form1
                             ' collector's.
                             If ProducentWbazie Then NowyRekBaza += Txt(TmpProd, DlugProducent)
                             If JM2Wbazie Then NowyRekBaza += Txt(TmpJM2, DlugJM2)
-                            LinijkaWysylacUrzadzenia = True
+                            WyslacRekord = True
                             ' klucz w tej samej postaci co w kopii bazy kolektora (kod dopełniony spacjami)
                             KluczKodu = NowyRekBaza.Substring(7, DlugKod)
-                            RekWarunkowe = Szukacz.Rows.Find(KluczKodu)
+                            RekordKopii = Szukacz.Rows.Find(KluczKodu)
                             ' A code repeated in the input file is compared against its earlier
                             ' occurrence. If the record differs, it is sent again and the later
                             ' version is kept in the copy.
-                            If RekWarunkowe Is Nothing Then
+                            If RekordKopii Is Nothing Then
                                 Szukacz.Rows.Add(KluczKodu, NowyRekBaza.Substring(7))
                             Else
                                 ' The comparison uses the whole record without its 7-character
@@ -372,17 +370,17 @@ Public Class Form1
                                 ' copy holds. Changing any width, field order or number format
                                 ' makes every stored record differ, so the next differential run
                                 ' resends every item.
-                                If RekWarunkowe.Item(1).ToString = NowyRekBaza.Substring(7) Then
-                                    LinijkaWysylacUrzadzenia = False
+                                If RekordKopii.Item(1).ToString = NowyRekBaza.Substring(7) Then
+                                    WyslacRekord = False
                                 Else
-                                    Szukacz.Rows(Szukacz.Rows.IndexOf(RekWarunkowe)).Item(1) = NowyRekBaza.Substring(7)
+                                    Szukacz.Rows(Szukacz.Rows.IndexOf(RekordKopii)).Item(1) = NowyRekBaza.Substring(7)
                                 End If
                             End If
                             ' CR ends each record on the wire. It is added only after the copy has
                             ' been updated, so the copy never holds it.
                             NowyRekBaza &= vbCr
 
-                            If LinijkaWysylacUrzadzenia Then
+                            If WyslacRekord Then
                                 Dim arrNowyRekBaza() As Byte = Encoding.Default.GetBytes(NowyRekBaza)
 
                                 Dim TmpLinKol As String = ""
@@ -421,7 +419,6 @@ Public Class Form1
                                             Exit While
                                         Else
                                             Thread.Sleep(1)
-                                            IleWstrzymano += 1
                                             IleCzekano = IleCzekano + 1
                                         End If
                                     End While
@@ -471,7 +468,6 @@ Public Class Form1
                             Exit While
                         Else
                             Thread.Sleep(1)
-                            IleWstrzymano += 1
                             IleCzekano = IleCzekano + 1
                         End If
                     End While
@@ -498,8 +494,8 @@ Public Class Form1
                     Dim IleCzekano As Integer = 0
                     If DateTime.Compare(DataBazy, Nothing) <> 0 Then
                         KomunikatDataBazy = ", ale nie potwierdzono aktualizacji daty bazy danych w kolektorze."
-                        Dim arrNowyRekBaza() As Byte = Encoding.Default.GetBytes("DATE-DB:" & DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCr)
-                        SerialPortCom.Write(arrNowyRekBaza, 0, arrNowyRekBaza.Length)
+                        Dim arrDataBazy() As Byte = Encoding.Default.GetBytes("DATE-DB:" & DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCr)
+                        SerialPortCom.Write(arrDataBazy, 0, arrDataBazy.Length)
                         While IleCzekano < 100
                             While SerialPortCom.BytesToRead > 0
                                 TmpLinKol &= SerialPortCom.ReadExisting
@@ -518,8 +514,8 @@ Public Class Form1
                     TmpLinKol = ""
                     IleCzekano = 0
                     Dim UstawionoProgram As Boolean = False
-                    Dim arrNowyRekBaza2() As Byte = Encoding.Default.GetBytes("PROGRAM:KC-Firma" & vbCr)
-                    SerialPortCom.Write(arrNowyRekBaza2, 0, arrNowyRekBaza2.Length)
+                    Dim arrProgram() As Byte = Encoding.Default.GetBytes("PROGRAM:KC-Firma" & vbCr)
+                    SerialPortCom.Write(arrProgram, 0, arrProgram.Length)
                     While IleCzekano < 100
                         While SerialPortCom.BytesToRead > 0
                             TmpLinKol &= SerialPortCom.ReadExisting
@@ -543,8 +539,8 @@ Public Class Form1
                     ' Włączanie podświetlania
                     TmpLinKol = ""
                     IleCzekano = 0
-                    Dim arrNowyRekBaza3() As Byte = Encoding.Default.GetBytes("BACKLIGHT" & vbCr)
-                    SerialPortCom.Write(arrNowyRekBaza3, 0, arrNowyRekBaza3.Length)
+                    Dim arrPodswietlenie() As Byte = Encoding.Default.GetBytes("BACKLIGHT" & vbCr)
+                    SerialPortCom.Write(arrPodswietlenie, 0, arrPodswietlenie.Length)
                     While IleCzekano < 100
                         While SerialPortCom.BytesToRead > 0
                             TmpLinKol &= SerialPortCom.ReadExisting
@@ -559,20 +555,20 @@ Public Class Form1
 
                     ' The beep with parameters is tried first. Plain BEEP follows when the
                     ' collector answers ERR-UNKNOWN or gives no answer in time.
-                    Dim PrzegladarkaBeep As Boolean = False
+                    Dim BeepPrawid As Boolean = False
                     TmpLinKol = ""
                     IleCzekano = 0
-                    Dim arrNowyRekBaza4() As Byte = Encoding.Default.GetBytes("BEEP:201052088405" & vbCr)
-                    SerialPortCom.Write(arrNowyRekBaza4, 0, arrNowyRekBaza4.Length)
+                    Dim arrBeepZParametrami() As Byte = Encoding.Default.GetBytes("BEEP:201052088405" & vbCr)
+                    SerialPortCom.Write(arrBeepZParametrami, 0, arrBeepZParametrami.Length)
                     While IleCzekano < 100
                         While SerialPortCom.BytesToRead > 0
                             TmpLinKol &= SerialPortCom.ReadExisting
                         End While
                         If TmpLinKol.IndexOf("OK-BEEP") >= 0 Then
-                            PrzegladarkaBeep = True
+                            BeepPrawid = True
                             Exit While
                         ElseIf TmpLinKol.IndexOf("ERR-UNKNOWN") >= 0 Then
-                            PrzegladarkaBeep = False
+                            BeepPrawid = False
                             Exit While
                         Else
                             Thread.Sleep(10)
@@ -580,11 +576,11 @@ Public Class Form1
                         IleCzekano = IleCzekano + 1
                     End While
 
-                    If Not PrzegladarkaBeep Then
+                    If Not BeepPrawid Then
                         TmpLinKol = ""
                         IleCzekano = 0
-                        Dim arrNowyRekBaza5() As Byte = Encoding.Default.GetBytes("BEEP" & vbCr)
-                        SerialPortCom.Write(arrNowyRekBaza5, 0, arrNowyRekBaza5.Length)
+                        Dim arrBeep() As Byte = Encoding.Default.GetBytes("BEEP" & vbCr)
+                        SerialPortCom.Write(arrBeep, 0, arrBeep.Length)
                         While IleCzekano < 100
                             While SerialPortCom.BytesToRead > 0
                                 TmpLinKol &= SerialPortCom.ReadExisting
@@ -681,12 +677,12 @@ NieWyslaneProgramowanie:
     ''' in PobierzBazeZPliku.
     ''' </summary>
     Private Sub ZapiszBazeDoPliku(ByRef TabelaKopiiBazy As DataTable, ByVal DataBazy As Date)
-        Dim LocalUserAppDataPath As String
+        Dim SciezkaZapisuKopii As String
         Dim FileOut As System.IO.FileStream = Nothing
         Try
-            LocalUserAppDataPath = System.IO.Directory.GetParent(Application.LocalUserAppDataPath).FullName & "\Bazy\"
-            If Not System.IO.Directory.Exists(LocalUserAppDataPath) Then System.IO.Directory.CreateDirectory(LocalUserAppDataPath)
-            FileOut = System.IO.File.Open(LocalUserAppDataPath & Me.LblNumerSeryjny.Text & ".txt", IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
+            SciezkaZapisuKopii = System.IO.Directory.GetParent(Application.LocalUserAppDataPath).FullName & "\Bazy\"
+            If Not System.IO.Directory.Exists(SciezkaZapisuKopii) Then System.IO.Directory.CreateDirectory(SciezkaZapisuKopii)
+            FileOut = System.IO.File.Open(SciezkaZapisuKopii & Me.LblNumerSeryjny.Text & ".txt", IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.Read)
         Catch ex As Exception
             MessageBox.Show("Nie udało się utworzyć pliku z kopią bazy danych kolektora" & vbCrLf & ex.Message, "Uwaga", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
@@ -695,16 +691,16 @@ NieWyslaneProgramowanie:
         Try
             ' The header line uses the same format as the DATE-DB command sent at the end.
             ' PobierzBazeZPliku compares the two strings, so both formats must change together.
-            Dim DateAsStr As Byte() = System.Text.Encoding.UTF8.GetBytes(DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCrLf)
-            Dim OwartoscLinii As Byte()
-            FileOut.Write(DateAsStr, 0, DateAsStr.Length)
+            Dim BuforNaglowka As Byte() = System.Text.Encoding.UTF8.GetBytes(DataBazy.ToString("yyyy-MM-dd HH:mm:ss") & vbCrLf)
+            Dim BuforLinii As Byte()
+            FileOut.Write(BuforNaglowka, 0, BuforNaglowka.Length)
             Dim Idx As Integer = 0
             Dim MaxIdx As Integer = TabelaKopiiBazy.Rows.Count
             ProgressBar1.Maximum = MaxIdx
             ProgressBar1.Style = ProgressBarStyle.Blocks
             For Each Wiersz As DataRow In TabelaKopiiBazy.Rows
-                OwartoscLinii = System.Text.Encoding.UTF8.GetBytes(Wiersz.Item(1).ToString & vbCrLf)
-                FileOut.Write(OwartoscLinii, 0, OwartoscLinii.Length)
+                BuforLinii = System.Text.Encoding.UTF8.GetBytes(Wiersz.Item(1).ToString & vbCrLf)
+                FileOut.Write(BuforLinii, 0, BuforLinii.Length)
                 Idx = Idx + 1
                 If (Idx Mod 10) = 0 Then
                     ProgressBar1.Value = Idx
@@ -728,12 +724,12 @@ NieWyslaneProgramowanie:
     End Sub
 
     Private Sub PobierzBazeZPliku(ByRef TabelaKopiiBazy As DataTable)
-        Dim LocalUserAppDataPath As String
+        Dim SciezkaZapisuKopii As String
         Dim FileIn As System.IO.StreamReader = Nothing
         Try
-            LocalUserAppDataPath = System.IO.Directory.GetParent(Application.LocalUserAppDataPath).FullName & "\Bazy\"
-            If Not System.IO.Directory.Exists(LocalUserAppDataPath) Then System.IO.Directory.CreateDirectory(LocalUserAppDataPath)
-            FileIn = System.IO.File.OpenText(LocalUserAppDataPath & Me.LblNumerSeryjny.Text & ".txt")
+            SciezkaZapisuKopii = System.IO.Directory.GetParent(Application.LocalUserAppDataPath).FullName & "\Bazy\"
+            If Not System.IO.Directory.Exists(SciezkaZapisuKopii) Then System.IO.Directory.CreateDirectory(SciezkaZapisuKopii)
+            FileIn = System.IO.File.OpenText(SciezkaZapisuKopii & Me.LblNumerSeryjny.Text & ".txt")
         Catch ex As Exception
             MessageBox.Show("Nie udało się utworzyć pliku z kopią bazy danych kolektora" & vbCrLf & ex.Message, "Uwaga", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Exit Sub
@@ -900,10 +896,10 @@ NieWyslaneProgramowanie:
                 Dim IleWTowarach As Integer = -1
                 Dim IleWTransakc As Integer = -1
                 Dim WolnaPamiec As Integer = -1
-                Dim DataBaza As Date
+                Dim SysDataCzas As Date
                 Dim DataSystem As String = ""
                 Dim DataBazaStr As String = ""
-                Dim TmpDataAkt As String = ""
+                Dim CzasSystem As String = ""
                 For Each Pozycja As String In Tablica
                     Try
                         ' The limit of 2 keeps colons inside the value. For example, "System
@@ -925,7 +921,7 @@ NieWyslaneProgramowanie:
                         ElseIf WynikParsowania(0) = "System date" Then
                             DataSystem = WynikParsowania(1)
                         ElseIf WynikParsowania(0) = "System time" Then
-                            TmpDataAkt = WynikParsowania(1)
+                            CzasSystem = WynikParsowania(1)
                         End If
                     Catch ex As Exception
 
@@ -964,7 +960,7 @@ NieWyslaneProgramowanie:
                 ' If parsing fails, DataBazyDanychKolekt becomes DateTime.MinValue, which
                 ' PobierzBazeZPliku then treats as not matching.
                 DateTime.TryParse(DataBazaStr, DataBazyDanychKolekt)
-                DateTime.TryParse(DataSystem & " " & TmpDataAkt, DataBaza)
+                DateTime.TryParse(DataSystem & " " & CzasSystem, SysDataCzas)
 
                 LblWolnaPamiec.Text = IIf(WolnaPamiec >= 0, WolnaPamiec, "---")
                 LblIleTowarow.Text = IIf(IleWTowarach >= 0, IleWTowarach, "---")
@@ -972,20 +968,20 @@ NieWyslaneProgramowanie:
                 ' Only years after 2000 are shown, so the 2000-01-01 date set by KasujBaze and an
                 ' unparsed date both appear as "---".
                 LblDataBazyDanychKolekt.Text = IIf(Year(DataBazyDanychKolekt) > 2000, DataBazyDanychKolekt.ToString("yyyy-MM-dd HH:mm:ss"), "---")
-                LblDataSystKolektora.Text = IIf(Year(DataBaza) > 2000, DataBaza.ToString("yyyy-MM-dd HH:mm:ss"), "---")
+                LblDataSystKolektora.Text = IIf(Year(SysDataCzas) > 2000, SysDataCzas.ToString("yyyy-MM-dd HH:mm:ss"), "---")
 
                 ' A clock difference of more than 2 minutes in either direction triggers the
                 ' prompt. Date and time go as separate commands with 1-second pauses, and no reply
                 ' is read for them.
-                If DataBaza < Now.AddMinutes(-2) Or DataBaza > Now.AddMinutes(2) Then
+                If SysDataCzas < Now.AddMinutes(-2) Or SysDataCzas > Now.AddMinutes(2) Then
                     If MessageBox.Show("Czas systemowy kolektora różni się od czasu w komputerze." & vbCrLf & "Czy zaktualizować czas w kolektorze?", "Uwaga", MessageBoxButtons.YesNo, MessageBoxIcon.Information) = Windows.Forms.DialogResult.Yes Then
                         ' aktualizuje datę
-                        Dim arrNowyRekData2() As Byte = Encoding.Default.GetBytes("SYS-DATE:" & Now.ToString("yyyy-MM-dd") & vbCr)
-                        SerialPortCom.Write(arrNowyRekData2, 0, arrNowyRekData2.Length)
+                        Dim arrData() As Byte = Encoding.Default.GetBytes("SYS-DATE:" & Now.ToString("yyyy-MM-dd") & vbCr)
+                        SerialPortCom.Write(arrData, 0, arrData.Length)
                         Thread.Sleep(1000)
                         ' aktualizuje czas
-                        Dim arrNowyRekData3() As Byte = Encoding.Default.GetBytes("SYS-TIME:" & Now.ToString("HH:mm:ss") & vbCr)
-                        SerialPortCom.Write(arrNowyRekData3, 0, arrNowyRekData3.Length)
+                        Dim arrCzas() As Byte = Encoding.Default.GetBytes("SYS-TIME:" & Now.ToString("HH:mm:ss") & vbCr)
+                        SerialPortCom.Write(arrCzas, 0, arrCzas.Length)
                         Thread.Sleep(1000)
                     End If
                 End If
