@@ -450,25 +450,25 @@ Public Class FormWeWy
                             If Wstaw Then
                                 Dim Bufor As Byte() = System.Text.Encoding.Default.GetBytes(TrescPelna)
 
-                                Dim Odczytane2 As String = ""
+                                Dim Odczytane As String = ""
                                 Dim Dodane As Boolean = False
                                 Dim LicznikWysylania As Integer = 0
                                 If Wyslano Then
                                     Do While Wys > 0 AndAlso LicznikWysylania < 400
                                         Do While SerialPortCom.BytesToRead > 0
-                                            Odczytane2 = Odczytane2 & SerialPortCom.ReadExisting()
+                                            Odczytane = Odczytane & SerialPortCom.ReadExisting()
                                         Loop
-                                        If Odczytane2.IndexOf("OK-ADD-DB") >= 0 Then
+                                        If Odczytane.IndexOf("OK-ADD-DB") >= 0 Then
                                             Dodane = True
                                             LicznikDod = LicznikDod + 1
                                             Exit Do
                                         End If
-                                        If Odczytane2.IndexOf("OK-UPD-DB") >= 0 Then
+                                        If Odczytane.IndexOf("OK-UPD-DB") >= 0 Then
                                             Dodane = True
                                             LicznikUpd = LicznikUpd + 1
                                             Exit Do
                                         End If
-                                        If Odczytane2.IndexOf("ERR-UPD-DB") >= 0 Then
+                                        If Odczytane.IndexOf("ERR-UPD-DB") >= 0 Then
                                             Dodane = True
                                             MessageBox.Show("Bład zapisu danych w pamięci kolektora" _
                                                             & vbCrLf & "Może to być związane z przepełnieniem pamięci lub uszkodzeniem bazy danych w kolektorze" _
@@ -476,7 +476,7 @@ Public Class FormWeWy
                                             Przerwij = True
                                             Exit Do
                                         End If
-                                        If Odczytane2.IndexOf("BAD-ADD-DB") >= 0 Then
+                                        If Odczytane.IndexOf("BAD-ADD-DB") >= 0 Then
                                             Dodane = True
                                             MessageBox.Show("Nieprawidłowy format bazy danych." _
                                                             , "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -516,24 +516,24 @@ Public Class FormWeWy
                 If Wyslano Then
 
                     Dim LicznikWysylania As Integer = 0
-                    Dim Odczytane2 As String = ""
+                    Dim Odczytane As String = ""
                     Dim Dodane As Boolean = False
                     Do While Wys > 0 AndAlso LicznikWysylania < 400
                         Do While SerialPortCom.BytesToRead > 0
-                            Odczytane2 = Odczytane2 & SerialPortCom.ReadExisting()
+                            Odczytane = Odczytane & SerialPortCom.ReadExisting()
                         Loop
 
-                        If Odczytane2.IndexOf("OK-ADD-DB") >= 0 Then
+                        If Odczytane.IndexOf("OK-ADD-DB") >= 0 Then
                             Dodane = True
                             LicznikDod = LicznikDod + 1
                             Exit Do
                         End If
-                        If Odczytane2.IndexOf("OK-UPD-DB") >= 0 Then
+                        If Odczytane.IndexOf("OK-UPD-DB") >= 0 Then
                             Dodane = True
                             LicznikUpd = LicznikUpd + 1
                             Exit Do
                         End If
-                        If Odczytane2.IndexOf("ERR-UPD-DB") >= 0 Then
+                        If Odczytane.IndexOf("ERR-UPD-DB") >= 0 Then
                             Dodane = True
                             MessageBox.Show("Bład zapisu danych w pamięci kolektora" _
                                             & vbCrLf & "Może to być związane z przepełnieniem pamięci lub uszkodzeniem bazy danych w kolektorze" _
@@ -541,7 +541,7 @@ Public Class FormWeWy
                             Przerwij = True
                             Exit Do
                         End If
-                        If Odczytane2.IndexOf("BAD-ADD-DB") >= 0 Then
+                        If Odczytane.IndexOf("BAD-ADD-DB") >= 0 Then
                             Dodane = True
                             MessageBox.Show("Nieprawidłowy format bazy danych." _
                                             , "Błąd", MessageBoxButtons.OK, MessageBoxIcon.Warning)
